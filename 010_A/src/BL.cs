@@ -1,0 +1,11 @@
+namespace A
+{
+    /// <summary>
+    /// Two-valued enum with values 0 and 1.
+    /// </summary>
+    internal enum BL
+    {
+        A = 0,
+        B = 1
+    }
+}

@@ -1,0 +1,12 @@
+namespace A
+{
+    /// <summary>
+    /// Three-valued enum with values 0 to 2.
+    /// </summary>
+    internal enum DK
+    {
+        A = 0,
+        B = 1,
+        C = 2
+    }
+}

@@ -1,0 +1,20 @@
+namespace A
+{
+    /// <summary>
+    /// Seven-field record passed by ref to the scroll-info delegates; if it is marshalled to native
+    /// code, the field order and types must stay as they are.
+    /// </summary>
+    internal struct JJ
+    {
+        /// <summary>
+        /// Both leading fields are unsigned and the rest are signed.
+        /// </summary>
+        public uint A;
+        public uint B;
+        public int ml;
+        public int mm;
+        public int C;
+        public int D;
+        public int E;
+    }
+}

@@ -1,0 +1,9 @@
+namespace A;
+using System.Windows.Forms;
+/// <summary>
+/// One shared instance, created when the type is first used; the class declares nothing else.
+/// </summary>
+internal sealed class MQ
+{
+	protected internal static readonly MQ tt = new MQ();
+}

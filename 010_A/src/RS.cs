@@ -1,0 +1,9 @@
+namespace A;
+using System.Windows.Forms;
+/// <summary>
+/// One shared instance, created when the type is first used; the class declares nothing else.
+/// </summary>
+internal sealed class RS
+{
+	internal static readonly RS vj = new RS();
+}

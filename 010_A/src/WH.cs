@@ -1,0 +1,10 @@
+namespace A;
+internal interface WH
+{
+	void A(BH A);
+
+	/// <summary>
+	/// Settable alongside the A method, which takes a BH argument.
+	/// </summary>
+	bool B { get; set; }
+}

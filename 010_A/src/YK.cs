@@ -1,0 +1,6 @@
+namespace A;
+internal enum YK
+{
+	A,
+	B
+}

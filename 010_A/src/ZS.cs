@@ -1,0 +1,10 @@
+namespace A;
+using TelsaNex.Drawing;
+using System.Windows.Forms;
+/// <summary>
+/// One shared instance, created when the type is first used; the class declares nothing else.
+/// </summary>
+internal sealed class ZS
+{
+	internal static readonly ZS xt = new ZS();
+}
