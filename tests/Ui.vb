@@ -1,5 +1,7 @@
 Imports System.Reflection
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives controls as a user would under Xvfb, where SendKeys does nothing: each key goes through
 ''' pre-processing and then the focused control's window procedure, as the message loop delivers it.
@@ -20,14 +22,14 @@ Public Module Ui
             f.Controls.Add(c)
         Next
         f.Show()
-        Application.DoEvents()
+        Settle()
         Return f
     End Function
 
     ''' <summary>Gives the control the focus, as a click or Tab would.</summary>
     Public Sub Focus(c As Control)
         c.Focus()
-        Application.DoEvents()
+        Settle()
     End Sub
 
     ''' <summary>Presses and releases one key on the control that has the focus in the form.</summary>
@@ -37,7 +39,7 @@ Public Module Ui
         If key = Keys.Enter Then Deliver(Focused(f), Message.Create(Focused(f).Handle, WM_CHAR, New IntPtr(13), IntPtr.Zero))
         c = Focused(f)
         Deliver(c, Message.Create(c.Handle, WM_KEYUP, New IntPtr(key), IntPtr.Zero))
-        Application.DoEvents()
+        Settle()
     End Sub
 
     ''' <summary>Types the text, one character at a time, into the control that has the focus.</summary>
@@ -46,7 +48,15 @@ Public Module Ui
             Dim c = Focused(f)
             Deliver(c, Message.Create(c.Handle, WM_CHAR, New IntPtr(AscW(ch)), IntPtr.Zero))
         Next
-        Application.DoEvents()
+        Settle()
+    End Sub
+
+    ''' <summary>Lets the X server's focus and paint events arrive and be handled.</summary>
+    Public Sub Settle()
+        For i = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Next
     End Sub
 
     Public Function Focused(parent As Control) As Control
