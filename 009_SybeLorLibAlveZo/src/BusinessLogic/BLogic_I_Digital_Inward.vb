@@ -139,7 +139,7 @@ Public Class BLogic_I_Digital_Inward
 
                     RowsMul = Tablemul.NewRow()
 
-                    RowsMul("Co_Path") = EltaNex.ccc_co_path
+                    RowsMul("Co_Path") = EltaNex.EltaNex.ccc_co_path
                     ' Each line row repeats the header fields and is told apart from the others
                     ' only by SrNo.
                     RowsMul("Ent_No") = _Entry_No

@@ -110,8 +110,8 @@ Namespace BusinessLogic
                 End If
                 ' The company fields come from the session, not from objAddress, so the loaded
                 ' T_CO_PATH is never written back.
-                Dr("CO_PATH") = EltaNex.ccc_co_path
-                Dr("CO_CODE") = EltaNex.ccc_co_code
+                Dr("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+                Dr("CO_CODE") = EltaNex.EltaNex.ccc_co_code
                 Dr("ENT_NO") = objAddress.T_ENT_NO
                 Dr("TR_CODE") = objAddress.T_TR_CODE
                 Dr("RE_FINISH") = objAddress.T_RE_FINISH
@@ -194,8 +194,8 @@ Namespace BusinessLogic
                 If (P_Dgv2.Rows.Count = 1) Then
                     Dt2 = Obj_DataAccess.GetSchema(TABLE_NAME_DTL)
                     Dr1 = Dt2.NewRow
-                    Dr1("CO_PATH") = EltaNex.ccc_co_path
-                    Dr1("CO_CODE") = EltaNex.ccc_co_code
+                    Dr1("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+                    Dr1("CO_CODE") = EltaNex.EltaNex.ccc_co_code
                     Dr1("ENT_NO") = p_OrderNo
                     Dr1("SR_NO") = 1
 
@@ -232,8 +232,8 @@ Namespace BusinessLogic
                             Dt2 = Obj_DataAccess.GetSchema(TABLE_NAME_DTL)
                         End If
                         Dr1 = Dt2.NewRow
-                        Dr1("CO_PATH") = EltaNex.ccc_co_path
-                        Dr1("CO_CODE") = EltaNex.ccc_co_code
+                        Dr1("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+                        Dr1("CO_CODE") = EltaNex.EltaNex.ccc_co_code
                         Dr1("ENT_NO") = p_OrderNo
                         Dr1("SR_NO") = n + 1
 

@@ -107,7 +107,7 @@ Public Class BLogic_L_Beam_Entry
 
 
             'If EntNo=0, then load the Table schema in dataTable for New Record.
-            If objAddress.T_Ent_No() <> 0 Then
+            If objAddress.T_Ent_No <> 0 Then
 
                 ' The edit loads the stored row so the adapter later issues an UPDATE for it
                 ' rather than an INSERT.

@@ -72,7 +72,7 @@ Public Class BLogic_L_Production
 
 
             'If EntNo=0, then load the Table schema in dataTable for New Record.
-            If objAddress.T_Ent_No() <> 0 Then
+            If objAddress.T_Ent_No <> 0 Then
 
                 dtSalesOrderDetail = Obj_DataA.GetRecordsByKeyValue(TABLE_NAME, "ENT_NO", objAddress.T_Ent_No.ToString)
                 If dtSalesOrderDetail Is Nothing OrElse dtSalesOrderDetail.Rows.Count = 0 Then

@@ -51,7 +51,7 @@ Public Class BLogic_Mst_Account_Station
 
                 dtrAddress = tmpDataTable.NewRow
 
-                dtrAddress("CO_PATH") = EltaNex.ccc_co_path
+                dtrAddress("CO_PATH") = EltaNex.EltaNex.ccc_co_path
                 dtrAddress("AC_CODE") = objAddress.T_AC_CODE
                 ' A header station code of 0 means each row takes its own station from
                 ' col_city_cd.
@@ -93,7 +93,7 @@ Public Class BLogic_Mst_Account_Station
     ''' the old rates stay. p_HasError is only ever set to True here.
     ''' </summary>
     Public Sub SaveFinal_ROLL(ByVal P_Dt_Detail_Table, ByVal P_Dgv, ByRef p_HasError)
-        Dim strConnectionString As String = EltaNex.All_sSQL_Strg
+        Dim strConnectionString As String = EltaNex.EltaNex.All_sSQL_Strg
         Dim sqlConnection As New System.Data.SqlClient.SqlConnection(strConnectionString)
         Dim sqlAdapter As New System.Data.SqlClient.SqlDataAdapter
         Dim sqlBuilder As New System.Data.SqlClient.SqlCommandBuilder
@@ -106,7 +106,7 @@ Public Class BLogic_Mst_Account_Station
         Try
             sqlCommand.Transaction = sqlTransaction
             'Delete exists record
-            sqlCommand.CommandText = "delete from " & TABLE_NAME & " where " & EltaNex.ccc_co_query & " and ac_code=" & Tmp_Ac_Code & ""
+            sqlCommand.CommandText = "delete from " & TABLE_NAME & " where " & EltaNex.EltaNex.ccc_co_query & " and ac_code=" & Tmp_Ac_Code & ""
             sqlCommand.ExecuteNonQuery()
 
             'Insert Detail

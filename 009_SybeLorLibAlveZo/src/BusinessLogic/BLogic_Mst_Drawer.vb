@@ -52,8 +52,8 @@ Public Class BLogic_Mst_Drawer
                 tmpDataTable = Obj_DataAccess.GetSchema(TABLE_NAME)
                 dtrAddress = tmpDataTable.NewRow
             End If
-            dtrAddress("co_path") = EltaNex.ccc_co_path
-            dtrAddress("co_code") = EltaNex.ccc_co_code
+            dtrAddress("co_path") = EltaNex.EltaNex.ccc_co_path
+            dtrAddress("co_code") = EltaNex.EltaNex.ccc_co_code
             dtrAddress("mst_code") = objAddress.T_MST_CODE
             dtrAddress("mst_name") = objAddress.T_MST_NAME
             dtrAddress("view_log") = objAddress.T_VIEW_LOG

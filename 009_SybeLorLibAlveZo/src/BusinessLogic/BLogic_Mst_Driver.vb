@@ -51,8 +51,8 @@ Public Class BLogic_Mst_Driver
                 tmpDataTable = Obj_DataAccess.GetSchema(TABLE_NAME)
                 dtrAddress = tmpDataTable.NewRow
             End If
-            dtrAddress("co_path") = EltaNex.ccc_co_path
-            dtrAddress("co_code") = EltaNex.ccc_co_code
+            dtrAddress("co_path") = EltaNex.EltaNex.ccc_co_path
+            dtrAddress("co_code") = EltaNex.EltaNex.ccc_co_code
             dtrAddress("mst_code") = objAddress.T_MST_CODE
             dtrAddress("driver_nm") = objAddress.T_DRIVER_NM
             dtrAddress("driver_licenceno") = objAddress.T_DRIVER_LICENCENO

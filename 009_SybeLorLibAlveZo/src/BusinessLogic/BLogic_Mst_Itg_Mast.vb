@@ -51,8 +51,8 @@ Public Class BLogic_Mst_Itg_Mast
                 tmpDataTable = Obj_DataAccess.GetSchema(TABLE_NAME)
                 dtrAddress = tmpDataTable.NewRow
             End If
-            dtrAddress("co_path") = EltaNex.ccc_co_path
-            dtrAddress("co_code") = EltaNex.ccc_co_code
+            dtrAddress("co_path") = EltaNex.EltaNex.ccc_co_path
+            dtrAddress("co_code") = EltaNex.EltaNex.ccc_co_code
             dtrAddress("grit_code") = objAddress.T_GRIT_CODE
             dtrAddress("grit_name") = objAddress.T_GRIT_NAME
 

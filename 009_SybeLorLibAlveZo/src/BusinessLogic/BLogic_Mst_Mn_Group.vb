@@ -50,8 +50,8 @@ Public Class BLogic_Mst_Mn_Group
                 tmpDataTable = Obj_DataAccess.GetSchema(TABLE_NAME)
                 dtrAddress = tmpDataTable.NewRow
             End If
-            dtrAddress("co_path") = EltaNex.ccc_co_path
-            dtrAddress("co_code") = EltaNex.ccc_co_code
+            dtrAddress("co_path") = EltaNex.EltaNex.ccc_co_path
+            dtrAddress("co_code") = EltaNex.EltaNex.ccc_co_code
             dtrAddress("main_code") = objAddress.T_MAIN_CODE
             dtrAddress("main_name") = objAddress.T_MAIN_NAME
             dtrAddress("view_log") = objAddress.T_VIEW_LOG

@@ -55,8 +55,8 @@ Public Class BLogic_Mst_Station
                 tmpDataTable = Obj_DataAccess.GetSchema(TABLE_NAME)
                 dtrAddress = tmpDataTable.NewRow
             End If
-            dtrAddress("co_path") = EltaNex.ccc_co_path
-            dtrAddress("co_code") = EltaNex.ccc_co_code
+            dtrAddress("co_path") = EltaNex.EltaNex.ccc_co_path
+            dtrAddress("co_code") = EltaNex.EltaNex.ccc_co_code
             dtrAddress("st_code") = objAddress.T_ST_CODE
             dtrAddress("st_name") = objAddress.T_ST_NAME
             dtrAddress("dist") = objAddress.T_DIST

@@ -69,8 +69,8 @@ Public Class BLogic_Mst_Unit
 
             End If
 
-            Row("co_path") = EltaNex.ccc_co_path
-            Row("co_code") = EltaNex.ccc_co_code
+            Row("co_path") = EltaNex.EltaNex.ccc_co_path
+            Row("co_code") = EltaNex.EltaNex.ccc_co_code
             ' For a new unit this 0 is overwritten below.
             Row("unit_code") = objAddress.T_UNIT_CODE
             Row("unit_name") = objAddress.T_UNIT_NAME

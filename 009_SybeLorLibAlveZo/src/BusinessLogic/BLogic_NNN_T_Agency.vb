@@ -134,7 +134,7 @@ Public Class BLogic_NNN_T_Agency
         If P_BtnClick = 1 Then
             tblAuto = New DataTable
             tblAuto = Obj_DataAccess_FR_Auto.GetDataByReader("SELECT MAX(SRAL_NO) MAX_SRAL_NO FROM T_AGENCY " &
-                                                             "WHERE CO_PATH='" & EltaNex.ccc_co_path & "'", Nothing)
+                                                             "WHERE CO_PATH='" & EltaNex.EltaNex.ccc_co_path & "'", Nothing)
             If tblAuto.Rows.Count > 0 Then
                 rAuto = Val(tblAuto.Rows(0)("MAX_SRAL_NO").ToString)
             End If
@@ -182,7 +182,7 @@ Public Class BLogic_NNN_T_Agency
             tmp_Bill_Date = objAddress.T_BILL_DATE
 
             ' Every header, item and ledger row is scoped to the current company path.
-            dr_Main_Table("CO_PATH") = EltaNex.ccc_co_path
+            dr_Main_Table("CO_PATH") = EltaNex.EltaNex.ccc_co_path
             ' ''Added/Modified for Save Post/ Save button.
 
             dr_Main_Table("ENT_NO") = objAddress.T_ENT_NO
@@ -298,7 +298,7 @@ Public Class BLogic_NNN_T_Agency
                 'Create new record to insert in table.
                 dr_Detail_Table = dt_Detail_Table.NewRow
 
-                dr_Detail_Table("CO_PATH") = EltaNex.ccc_co_path
+                dr_Detail_Table("CO_PATH") = EltaNex.EltaNex.ccc_co_path
                 dr_Detail_Table("ENT_NO") = lEntno
                 ' Line numbers are rebuilt from 1 in grid order on every save, because all old
                 ' item rows are deleted and rewritten.
@@ -374,7 +374,7 @@ Public Class BLogic_NNN_T_Agency
         ' 'N'.
         dt_TblSl_Pd = Obj_DataAccess_FR_Auto.GetDataByReader("select sum(adjust)-sum(tot_disc) as Adjust_Amt " &
                                                      "from T_AGENCY_CASH_RPD " &
-                                                     "where co_path='" & EltaNex.ccc_co_path & "' and sp_type = '" & TABLE_SL_SPTYPE & "' and xx_ent = " & lEntno & " and new='N'", Nothing)
+                                                     "where co_path='" & EltaNex.EltaNex.ccc_co_path & "' and sp_type = '" & TABLE_SL_SPTYPE & "' and xx_ent = " & lEntno & " and new='N'", Nothing)
 
         If dt_TblSl_Pd.Rows.Count > 0 Then
             ' The bill counts as closed ("C") only when its net total equals exactly the recorded
@@ -403,8 +403,8 @@ Public Class BLogic_NNN_T_Agency
 
             'Create new record to insert in table.
             dr_Data = dt_Data.NewRow()
-            dr_Data("co_path") = EltaNex.ccc_co_path
-            dr_Data("co_code") = EltaNex.ccc_co_code
+            dr_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+            dr_Data("co_code") = EltaNex.EltaNex.ccc_co_code
             dr_Data("ent_no") = lEntno
             dr_Data("ent_date") = objAddress.T_BILL_DATE
             dr_Data("tr_type") = TABLE_SL_TRTYPE   '"SL"
@@ -443,8 +443,8 @@ Public Class BLogic_NNN_T_Agency
             ''''''''''''''''''''''''''''
             'Create new record to insert in table.
             dr_Data = dt_Data.NewRow()
-            dr_Data("co_path") = EltaNex.ccc_co_path
-            dr_Data("co_code") = EltaNex.ccc_co_code
+            dr_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+            dr_Data("co_code") = EltaNex.EltaNex.ccc_co_code
             dr_Data("ent_no") = lEntno
             dr_Data("ent_date") = objAddress.T_BILL_DATE
             dr_Data("tr_type") = TABLE_PU_TRTYPE   '"PU"

@@ -142,7 +142,7 @@ Public Class BLogic_T_Agency
             Dim Dt1 As New DataTable
             ' The serial maximum is looked up only when P_BtnClick is 1. Any failure here is
             ' outside the Try and reaches the caller.
-            Dt1 = Obj_DataAccess.GetDataByReader("SELECT MAX(SRAL_NO) MAX_SRAL_NO FROM T_AGENCY WHERE CO_PATH='" & EltaNex.ccc_co_path & "'", Nothing)
+            Dt1 = Obj_DataAccess.GetDataByReader("SELECT MAX(SRAL_NO) MAX_SRAL_NO FROM T_AGENCY WHERE CO_PATH='" & EltaNex.EltaNex.ccc_co_path & "'", Nothing)
             If Dt1.Rows.Count > 0 Then
                 r = Val(Dt1.Rows(0).Item("MAX_SRAL_NO").ToString())
             End If
@@ -189,7 +189,7 @@ Public Class BLogic_T_Agency
             l_Tax_percent = objAddress.T_BILL_DATE
 
             ' The company path always comes from the current session, not from objAddress.
-            Tmp_row.Item("CO_PATH") = EltaNex.ccc_co_path
+            Tmp_row.Item("CO_PATH") = EltaNex.EltaNex.ccc_co_path
             Tmp_row.Item("ENT_NO") = objAddress.T_ENT_NO
             Tmp_row.Item("TR_CODE") = objAddress.T_TR_CODE
             Tmp_row.Item("SRAL_NO") = objAddress.T_SRAL_NO
@@ -297,7 +297,7 @@ Public Class BLogic_T_Agency
 
                 Dim Tmp_row_dtl As DataRow = Obj_Temp_Dtl_Table.NewRow
 
-                Tmp_row_dtl.Item("CO_PATH") = EltaNex.ccc_co_path
+                Tmp_row_dtl.Item("CO_PATH") = EltaNex.EltaNex.ccc_co_path
                 Tmp_row_dtl.Item("ENT_NO") = m_Ent_No
                 Tmp_row_dtl.Item("SR_NO") = I + 1
                 ' Detail rows are always tagged with the sale type and take the header TR_CODE,
@@ -394,7 +394,7 @@ Public Class BLogic_T_Agency
         ' Receipts are totalled as sum of adjust minus sum of tot_disc, over unpaid-type ('N')
         ' rows posted against this entry's sale side. With no matching rows the SUM is NULL, which
         ' Val turns into 0.
-        Obj_Account_Data_Table = Obj_DataAccess.GetDataByReader("select sum(adjust)-sum(tot_disc) as Adjust_Amt from T_AGENCY_CASH_RPD where co_path='" & EltaNex.ccc_co_path & "' and sp_type = '" & TABLE_SL_SPTYPE & "' and xx_ent = " & m_Ent_No & " and new='N'", Nothing)
+        Obj_Account_Data_Table = Obj_DataAccess.GetDataByReader("select sum(adjust)-sum(tot_disc) as Adjust_Amt from T_AGENCY_CASH_RPD where co_path='" & EltaNex.EltaNex.ccc_co_path & "' and sp_type = '" & TABLE_SL_SPTYPE & "' and xx_ent = " & m_Ent_No & " and new='N'", Nothing)
         If Obj_Account_Data_Table.Rows.Count > 0 Then
             ' Both ledger lines are marked settled ("C") only when the receipts equal the net
             ' total exactly. For example, a net of 10,000 with adjusts of 10,200 and discounts of
@@ -411,8 +411,8 @@ Public Class BLogic_T_Agency
 
 
             Tmp_Data_Row = Tmp_Data_Table.NewRow
-            Tmp_Data_Row.Item("co_path") = EltaNex.ccc_co_path
-            Tmp_Data_Row.Item("co_code") = EltaNex.ccc_co_code
+            Tmp_Data_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+            Tmp_Data_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
             Tmp_Data_Row.Item("ent_no") = m_Ent_No
             ' Both ledger lines are dated by the bill date.
             Tmp_Data_Row.Item("ent_date") = objAddress.T_BILL_DATE
@@ -439,8 +439,8 @@ Public Class BLogic_T_Agency
             Tmp_Data_Table.Rows.Add(Tmp_Data_Row)
 
             Tmp_Data_Row = Tmp_Data_Table.NewRow
-            Tmp_Data_Row.Item("co_path") = EltaNex.ccc_co_path
-            Tmp_Data_Row.Item("co_code") = EltaNex.ccc_co_code
+            Tmp_Data_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+            Tmp_Data_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
             Tmp_Data_Row.Item("ent_no") = m_Ent_No
             Tmp_Data_Row.Item("ent_date") = objAddress.T_BILL_DATE
             Tmp_Data_Row.Item("tr_type") = TABLE_PU_TRTYPE
@@ -488,7 +488,7 @@ Public Class BLogic_T_Agency
     ''' p_HasError is only ever set to True here, so the caller must start it at False.
     ''' </summary>
     Public Sub SaveFinal_ROLL(ByVal P_Dt_Main_Table, ByVal P_Dt_Detail_Table, ByVal P_Dt_TranData_Table, ByVal P_EntNo, ByVal P_BtnClick, ByRef p_HasError)
-        Dim Sql_Connection_String As String = EltaNex.All_sSQL_Strg
+        Dim Sql_Connection_String As String = EltaNex.EltaNex.All_sSQL_Strg
         Dim objConnection As New SqlConnection(Sql_Connection_String)
         Dim objDataAdapter As New SqlDataAdapter
         Dim objCommandBuilder As New SqlCommandBuilder
@@ -565,7 +565,7 @@ Public Class BLogic_T_Agency
     ''' transaction. Returns 1 or 0 and shows no message on failure.
     ''' </summary>
     Public Function DataDelete_ROLL(ByVal P_EntNo, ByVal P_Dgv) As Integer
-        Dim Sql_Connection_String As String = EltaNex.All_sSQL_Strg
+        Dim Sql_Connection_String As String = EltaNex.EltaNex.All_sSQL_Strg
         Dim objConnection As New SqlConnection(Sql_Connection_String)
         Dim objDataAdapter As New SqlDataAdapter
         Dim objCommandBuilder As New SqlCommandBuilder

@@ -102,8 +102,8 @@ Public Class BLogic_T_Cash_OldMn
             dt_Cash_Mn = Obj_Da.GetSchema(TABLE_NAME) ' objAddress.T_ENT_NO is 0 -> insert new record
             dr = dt_Cash_Mn.NewRow
          End If
-         dr("CO_PATH") = EltaNex.ccc_co_path
-         dr("CO_CODE") = EltaNex.ccc_co_code
+         dr("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+         dr("CO_CODE") = EltaNex.EltaNex.ccc_co_code
          dr("ENT_NO") = objAddress.T_ENT_NO
          dr("SRAL_NO") = objAddress.T_SRAL_NO
          dr("CSRAL_NO") = objAddress.T_CSRAL_NO
@@ -163,8 +163,8 @@ Public Class BLogic_T_Cash_OldMn
             End If
 
             Dim dr2 As DataRow = dt_Cash_RPD.NewRow
-            dr2("CO_PATH") = EltaNex.ccc_co_path
-            dr2("CO_CODE") = EltaNex.ccc_co_code
+            dr2("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+            dr2("CO_CODE") = EltaNex.EltaNex.ccc_co_code
             dr2("ENT_NO") = TT_Ent_No
             dr2("NO_SR") = RwCnt
             dr2("STATUS") = P_Dgv.Item("col_cp", RwCnt).Value.ToString
@@ -242,8 +242,8 @@ Public Class BLogic_T_Cash_OldMn
          '=====================Bank Entery =======================
          Dim dr4 As DataRow
          dr4 = dt_TranData_Table.NewRow()
-         dr4("co_path") = EltaNex.ccc_co_path
-         dr4("co_code") = EltaNex.ccc_co_code
+         dr4("co_path") = EltaNex.EltaNex.ccc_co_path
+         dr4("co_code") = EltaNex.EltaNex.ccc_co_code
          dr4("ent_no") = TT_Ent_No
          dr4("ent_date") = objAddress.T_REC_DATE 'Rec_Date
          dr4("tr_type") = TABLE_TRTYPE
@@ -276,8 +276,8 @@ Public Class BLogic_T_Cash_OldMn
 
          '=====================CR / PARTY Entery =======================
          dr4 = dt_TranData_Table.NewRow()
-         dr4("co_path") = EltaNex.ccc_co_path
-         dr4("co_code") = EltaNex.ccc_co_code
+         dr4("co_path") = EltaNex.EltaNex.ccc_co_path
+         dr4("co_code") = EltaNex.EltaNex.ccc_co_code
          dr4("ent_no") = TT_Ent_No
          dr4("ent_date") = objAddress.T_REC_DATE 'Rec_Date
          dr4("tr_type") = TABLE_TRTYPE
@@ -412,8 +412,8 @@ Public Class BLogic_T_Cash_OldMn
 
       Dim dr9_Addless_Data As DataRow
       dr9_Addless_Data = P_Dt_TranData1_Table.NewRow()
-      dr9_Addless_Data("co_path") = EltaNex.ccc_co_path
-      dr9_Addless_Data("co_code") = EltaNex.ccc_co_code
+      dr9_Addless_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+      dr9_Addless_Data("co_code") = EltaNex.EltaNex.ccc_co_code
       dr9_Addless_Data("ent_no") = T_EntNo
       dr9_Addless_Data("ent_date") = P_objAddress.T_REC_DATE 'Rec_Date
       dr9_Addless_Data("tr_type") = TABLE_TRTYPE
@@ -438,8 +438,8 @@ Public Class BLogic_T_Cash_OldMn
       P_Dt_TranData1_Table.Rows.Add(dr9_Addless_Data)
 
       dr9_Addless_Data = P_Dt_TranData1_Table.NewRow()
-      dr9_Addless_Data("co_path") = EltaNex.ccc_co_path
-      dr9_Addless_Data("co_code") = EltaNex.ccc_co_code
+      dr9_Addless_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+      dr9_Addless_Data("co_code") = EltaNex.EltaNex.ccc_co_code
       dr9_Addless_Data("ent_no") = T_EntNo
       dr9_Addless_Data("ent_date") = P_objAddress.T_REC_DATE 'Rec_Date
       dr9_Addless_Data("tr_type") = TABLE_TRTYPE
@@ -776,8 +776,8 @@ Public Class BLogic_T_Cash_OldMn
                '=====================BANK entery =======================
                Dim dr4 As DataRow
                dr4 = dt4_Tran.NewRow()
-               dr4("co_path") = EltaNex.ccc_co_path
-               dr4("co_code") = EltaNex.ccc_co_code
+               dr4("co_path") = EltaNex.EltaNex.ccc_co_path
+               dr4("co_code") = EltaNex.EltaNex.ccc_co_code
                dr4("ent_no") = P_EntNo
                dr4("ent_date") = objAddress.T_RT_DATE 'Rec_Date
                dr4("tr_type") = TABLE_TRTYPE
@@ -810,8 +810,8 @@ Public Class BLogic_T_Cash_OldMn
 
                '=====================CR / PARTY Entery =======================
                dr4 = dt4_Tran.NewRow()
-               dr4("co_path") = EltaNex.ccc_co_path
-               dr4("co_code") = EltaNex.ccc_co_code
+               dr4("co_path") = EltaNex.EltaNex.ccc_co_path
+               dr4("co_code") = EltaNex.EltaNex.ccc_co_code
                dr4("ent_no") = P_EntNo
                dr4("ent_date") = objAddress.T_RT_DATE 'Rec_Date
                dr4("tr_type") = TABLE_TRTYPE

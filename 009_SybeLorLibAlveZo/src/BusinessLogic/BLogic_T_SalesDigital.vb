@@ -197,8 +197,8 @@ Public Class BLogic_T_SalesDigital
             BILL_DATE = objAddress.T_BILL_DATE
             SGC = objAddress.T_SGC
 
-            Dr_Main("CO_PATH") = EltaNex.ccc_co_path
-            Dr_Main("CO_CODE") = EltaNex.ccc_co_code
+            Dr_Main("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+            Dr_Main("CO_CODE") = EltaNex.EltaNex.ccc_co_code
             Dr_Main("ENT_NO") = objAddress.T_ENT_NO
             Dr_Main("TR_CODE") = objAddress.T_TR_CODE
             Dr_Main("BOOK_NO") = objAddress.T_BOOK_NO
@@ -588,8 +588,8 @@ Public Class BLogic_T_SalesDigital
                     ' though an edit still deletes the old quantity rows.
                     If I = 0 Then Dt_Detail_Qty_Table = Dt_Data_Access.GetSchema(TABLE_NAME_DTL_QTY)
                     DrrQtyDetail = Dt_Detail_Qty_Table.NewRow
-                    DrrQtyDetail("CO_PATH") = EltaNex.ccc_co_path
-                    DrrQtyDetail("CO_CODE") = EltaNex.ccc_co_code
+                    DrrQtyDetail("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+                    DrrQtyDetail("CO_CODE") = EltaNex.EltaNex.ccc_co_code
                     DrrQtyDetail("ENT_NO") = GR_NO
                     DrrQtyDetail("TR_CODE") = objAddress.T_TR_CODE
                     DrrQtyDetail("SR_NO") = Dt.Rows(I)("sr_no").ToString()
@@ -631,7 +631,7 @@ Public Class BLogic_T_SalesDigital
                 For I = 0 To Dt_DO.Rows.Count - 1
                     If I = 0 Then Dt_Detail_Do_Table = Dt_Data_Access.GetSchema(TABLE_NAME_DT_QTY)
                     DrrDoDetail = Dt_Detail_Do_Table.NewRow
-                    DrrDoDetail("CO_PATH") = EltaNex.ccc_co_path
+                    DrrDoDetail("CO_PATH") = EltaNex.EltaNex.ccc_co_path
                     DrrDoDetail("ENT_NO") = GR_NO
                     DrrDoDetail("LOT_NO") = Dt_DO.Rows(I)("LOT_NO").ToString()
                     DrrDoDetail("ITEMSR_NO") = Dt_DO.Rows(I)("ITEMSR_NO").ToString()
@@ -659,7 +659,7 @@ Public Class BLogic_T_SalesDigital
         STAUS = "P"
 
         Dim Dt1 As New DataTable
-        Dt1 = Dt_Data_Access.GetDataByReader("select sum(adjust)-sum(tot_disc) as Adjust_Amt from t_cash_rpd where co_path='" + EltaNex.ccc_co_path + "' and sp_type = '" + TABLE_SPTYPE + "' and xx_ent = " & GR_NO & " and new='N'", Nothing)
+        Dt1 = Dt_Data_Access.GetDataByReader("select sum(adjust)-sum(tot_disc) as Adjust_Amt from t_cash_rpd where co_path='" + EltaNex.EltaNex.ccc_co_path + "' and sp_type = '" + TABLE_SPTYPE + "' and xx_ent = " & GR_NO & " and new='N'", Nothing)
         If Dt1.Rows.Count > 0 Then
             ' The party posting gets pend "C" only when the receipt adjustments in t_cash_rpd,
             ' less their discounts, equal NET_TOT exactly; otherwise it stays "P". Example: adjust
@@ -705,8 +705,8 @@ Public Class BLogic_T_SalesDigital
             Dt_Tran_Data = Dt_Data_Access.GetSchema(Js_Validation.TABLE_TRANDATA)
             Dr_Tran_Data = Dt_Tran_Data.NewRow
 
-            Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-            Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+            Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+            Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
             Dr_Tran_Data("ent_no") = GR_NO
             Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
             Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -745,8 +745,8 @@ Public Class BLogic_T_SalesDigital
             '------------------------------------------------------------------------------'
             Dr_Tran_Data = Dt_Tran_Data.NewRow
 
-            Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-            Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+            Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+            Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
             Dr_Tran_Data("ent_no") = GR_NO
             Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
             Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -781,8 +781,8 @@ Public Class BLogic_T_SalesDigital
             If T_IGST_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
 
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -808,8 +808,8 @@ Public Class BLogic_T_SalesDigital
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
 
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -838,8 +838,8 @@ Public Class BLogic_T_SalesDigital
             ' SGST is non-zero.
             If T_SGST_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -865,8 +865,8 @@ Public Class BLogic_T_SalesDigital
 
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -891,8 +891,8 @@ Public Class BLogic_T_SalesDigital
                 Dt_Tran_Data.Rows.Add(Dr_Tran_Data)
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -917,8 +917,8 @@ Public Class BLogic_T_SalesDigital
                 Dt_Tran_Data.Rows.Add(Dr_Tran_Data)
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -945,8 +945,8 @@ Public Class BLogic_T_SalesDigital
 
             If T_CESS_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -972,8 +972,8 @@ Public Class BLogic_T_SalesDigital
 
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -1000,8 +1000,8 @@ Public Class BLogic_T_SalesDigital
 
             If T_TCS_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -1031,8 +1031,8 @@ Public Class BLogic_T_SalesDigital
             ' the NET_TOT split.
             If T_TDS_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -1058,8 +1058,8 @@ Public Class BLogic_T_SalesDigital
 
 
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -1088,8 +1088,8 @@ Public Class BLogic_T_SalesDigital
             ' T_ROUND_OFF as stored, so a negative round-off becomes a negative credit.
             If ROUNDOFF_AMT <> 0.0 Then
                 Dr_Tran_Data = Dt_Tran_Data.NewRow
-                Dr_Tran_Data("co_path") = EltaNex.ccc_co_path
-                Dr_Tran_Data("co_code") = EltaNex.ccc_co_code
+                Dr_Tran_Data("co_path") = EltaNex.EltaNex.ccc_co_path
+                Dr_Tran_Data("co_code") = EltaNex.EltaNex.ccc_co_code
                 Dr_Tran_Data("ent_no") = GR_NO
                 Dr_Tran_Data("ent_date") = objAddress.T_BILL_DATE
                 Dr_Tran_Data("tr_type") = TABLE_TRTYPE
@@ -1151,7 +1151,7 @@ Public Class BLogic_T_SalesDigital
                     ByVal P_Dt_Outward_Table)
 
         Dim AppStrg As String
-        AppStrg = EltaNex.All_sSQL_Strg
+        AppStrg = EltaNex.EltaNex.All_sSQL_Strg
 
         Dim Conn As New SqlConnection(AppStrg)
         Dim Da As New SqlDataAdapter
@@ -1180,7 +1180,7 @@ Public Class BLogic_T_SalesDigital
                 ' Old postings are removed only when P_BtnClick is 2, and only those with sp_type
                 ' '1SL', so rows posted under the same ent_no with another sp_type stay. An edit
                 ' saved with any other P_BtnClick adds the new postings next to the old ones.
-                scc.CommandText = "delete from " & SybeLor.LibAlveZo.Utils.JS_Validation.TABLE_TRANDATA & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no and sp_type = '" & TABLE_SPTYPE & "'"
+                scc.CommandText = "delete from " & SybeLor.LibAlveZo.Utils.JS_Validation.TABLE_TRANDATA & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no and sp_type = '" & TABLE_SPTYPE & "'"
                 scc.ExecuteNonQuery()
             End If
 
@@ -1193,7 +1193,7 @@ Public Class BLogic_T_SalesDigital
             ' Old items are deleted after the header is saved but before the new items are
             ' inserted. The new rows reuse the same ENT_NO with SR_NO 1..n.
             If P_BtnClick = 2 Then
-                scc.CommandText = "delete from " & TABLE_NAME_DTL & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+                scc.CommandText = "delete from " & TABLE_NAME_DTL & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
                 scc.ExecuteNonQuery()
             End If
 
@@ -1205,9 +1205,9 @@ Public Class BLogic_T_SalesDigital
             ' On edit, the old quantity and outward rows are removed even when the new bill has
             ' none to insert.
             If P_BtnClick = 2 Then
-                scc.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+                scc.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
                 scc.ExecuteNonQuery()
-                scc.CommandText = "delete from i_outward_dt where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+                scc.CommandText = "delete from i_outward_dt where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
                 scc.ExecuteNonQuery()
             End If
 
@@ -1233,7 +1233,7 @@ Public Class BLogic_T_SalesDigital
             ' challan line in I_SL_CH_IT to stock_cp 'C'. DataDelete_ROLL sets it back to 'P'.
             For I As Integer = 0 To P_Dt_Detail_Table.Rows.Count - 1
                 If Val(P_Dt_Detail_Table.Rows(I)("xx_ent_no").ToString()) <> 0 Then
-                    scc.CommandText = "UPDATE I_SL_CH_IT set stock_cp='C' where " & EltaNex.ccc_co_query & " and ent_no=" & Val(P_Dt_Detail_Table.Rows(I)("xx_ent_no").ToString()) & " and sr_no= " & Val(P_Dt_Detail_Table.Rows(I)("xx_sr_no").ToString()) & ""
+                    scc.CommandText = "UPDATE I_SL_CH_IT set stock_cp='C' where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=" & Val(P_Dt_Detail_Table.Rows(I)("xx_ent_no").ToString()) & " and sr_no= " & Val(P_Dt_Detail_Table.Rows(I)("xx_sr_no").ToString()) & ""
                     scc.ExecuteNonQuery()
                 End If
             Next
@@ -1265,7 +1265,7 @@ Public Class BLogic_T_SalesDigital
     Public Function DataDelete_ROLL(ByVal P_EntNo, ByVal P_Dgv) As Integer
 
         Dim AppStrg As String
-        AppStrg = EltaNex.All_sSQL_Strg
+        AppStrg = EltaNex.EltaNex.All_sSQL_Strg
 
         Dim Conn As New SqlConnection(AppStrg)
         Dim Da As New SqlDataAdapter
@@ -1279,21 +1279,21 @@ Public Class BLogic_T_SalesDigital
             scc.Transaction = Trans
             scc.Parameters.AddWithValue("@ent_no", P_EntNo)
 
-            scc.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+            scc.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
             scc.ExecuteNonQuery()
 
-            scc.CommandText = "delete from " & TABLE_NAME_DTL & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+            scc.CommandText = "delete from " & TABLE_NAME_DTL & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
             scc.ExecuteNonQuery()
 
             ' Only postings with sp_type '1SL' are deleted, which matches what SaveData_ROLL
             ' writes.
-            scc.CommandText = "delete from " & SybeLor.LibAlveZo.Utils.JS_Validation.TABLE_TRANDATA & " where " & EltaNex.ccc_co_query & " and ent_no=@ent_no and sp_type='" & TABLE_SPTYPE & "'"
+            scc.CommandText = "delete from " & SybeLor.LibAlveZo.Utils.JS_Validation.TABLE_TRANDATA & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no and sp_type='" & TABLE_SPTYPE & "'"
             scc.ExecuteNonQuery()
 
-            scc.CommandText = "delete from " & TABLE_NAME & "     where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+            scc.CommandText = "delete from " & TABLE_NAME & "     where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
             scc.ExecuteNonQuery()
 
-            scc.CommandText = "delete from i_outward_dt where " & EltaNex.ccc_co_query & " and ent_no=@ent_no"
+            scc.CommandText = "delete from i_outward_dt where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
             scc.ExecuteNonQuery()
 
             ' Challan lines are reopened from the rows in P_Dgv, not from the stored T_SL_ITEM
@@ -1302,7 +1302,7 @@ Public Class BLogic_T_SalesDigital
             ' returns 0.
             For i As Integer = 0 To P_Dgv.Rows.Count - 2
                 If Val(P_Dgv.Item("col_xx_ent_no", i).Value.ToString()) <> 0 Then
-                    scc.CommandText = "UPDATE I_SL_CH_IT set stock_cp='P' where " & EltaNex.ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent_no", i).Value.ToString()) & " and sr_no= " & Val(P_Dgv.Item("col_xx_sr_no", i).Value.ToString()) & ""
+                    scc.CommandText = "UPDATE I_SL_CH_IT set stock_cp='P' where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent_no", i).Value.ToString()) & " and sr_no= " & Val(P_Dgv.Item("col_xx_sr_no", i).Value.ToString()) & ""
                     scc.ExecuteNonQuery()
                 End If
             Next

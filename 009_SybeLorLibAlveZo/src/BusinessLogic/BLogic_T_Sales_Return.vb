@@ -179,8 +179,8 @@ Public Class BLogic_T_Sales_Return
 
             ' Every saved row carries the current company's path and code. The deletes on modify
             ' and delete filter by ccc_co_query, so only rows of the current company are replaced.
-            tmp_Data_Row.Item("CO_PATH") = EltaNex.ccc_co_path
-            tmp_Data_Row.Item("CO_CODE") = EltaNex.ccc_co_code
+            tmp_Data_Row.Item("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+            tmp_Data_Row.Item("CO_CODE") = EltaNex.EltaNex.ccc_co_code
             tmp_Data_Row.Item("ENT_NO") = objAddress.T_ENT_NO
             tmp_Data_Row.Item("TR_CODE") = objAddress.T_TR_CODE
             tmp_Data_Row.Item("SRAL_NO") = objAddress.T_SRAL_NO
@@ -312,8 +312,8 @@ Public Class BLogic_T_Sales_Return
                 If Row = 0 Then Table_Detail = Obj_DataAccess.GetSchema(TABLE_NAME_DTL)
                 'for TrnDetail Table
                 tmp_Data_Row_Dtl = Table_Detail.NewRow
-                tmp_Data_Row_Dtl.Item("CO_PATH") = EltaNex.ccc_co_path
-                tmp_Data_Row_Dtl.Item("CO_CODE") = EltaNex.ccc_co_code
+                tmp_Data_Row_Dtl.Item("CO_PATH") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Row_Dtl.Item("CO_CODE") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Row_Dtl.Item("ENT_NO") = New_EntNo
 
                 ' Line numbers start at 1 and follow the grid order. They are renumbered on every
@@ -432,8 +432,8 @@ Public Class BLogic_T_Sales_Return
             Table_All = Obj_DataAccess.GetSchema(JS_Validation.TABLE_TRANDATA)
             tmp_Data_Qty_Row = Table_All.NewRow
 
-            tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-            tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+            tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+            tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
             tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
             tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
             tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -469,8 +469,8 @@ Public Class BLogic_T_Sales_Return
 
             '************for Debtors AC_code 
             tmp_Data_Qty_Row = Table_All.NewRow
-            tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-            tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+            tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+            tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
             tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
             tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
             tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -507,8 +507,8 @@ Public Class BLogic_T_Sales_Return
                 '********for SGST 62 Igst 
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -535,8 +535,8 @@ Public Class BLogic_T_Sales_Return
 
                 '************for Debtors 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -566,8 +566,8 @@ Public Class BLogic_T_Sales_Return
             '************for SGST CGST CST_AC_Code SGST
             If (sgst_a) <> 0 Then
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -595,8 +595,8 @@ Public Class BLogic_T_Sales_Return
                 Table_All.Rows.Add(tmp_Data_Qty_Row)
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -622,8 +622,8 @@ Public Class BLogic_T_Sales_Return
 
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -648,8 +648,8 @@ Public Class BLogic_T_Sales_Return
                 Table_All.Rows.Add(tmp_Data_Qty_Row)
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -677,8 +677,8 @@ Public Class BLogic_T_Sales_Return
             '**********for Cess_Ac_code
             If (cess_a) <> 0 Then
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -703,8 +703,8 @@ Public Class BLogic_T_Sales_Return
                 Table_All.Rows.Add(tmp_Data_Qty_Row)
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -734,8 +734,8 @@ Public Class BLogic_T_Sales_Return
             If (l_tcs_a) <> 0 Then
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -766,8 +766,8 @@ Public Class BLogic_T_Sales_Return
             If (l_i_amt) <> 0 Then
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -792,8 +792,8 @@ Public Class BLogic_T_Sales_Return
                 Table_All.Rows.Add(tmp_Data_Qty_Row)
 
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE
@@ -823,8 +823,8 @@ Public Class BLogic_T_Sales_Return
             ' negative round-off is posted as a negative credit, not moved to the debit side.
             If (s_round_off1) <> 0 Then
                 tmp_Data_Qty_Row = Table_All.NewRow
-                tmp_Data_Qty_Row.Item("co_path") = EltaNex.ccc_co_path
-                tmp_Data_Qty_Row.Item("co_code") = EltaNex.ccc_co_code
+                tmp_Data_Qty_Row.Item("co_path") = EltaNex.EltaNex.ccc_co_path
+                tmp_Data_Qty_Row.Item("co_code") = EltaNex.EltaNex.ccc_co_code
                 tmp_Data_Qty_Row.Item("ent_no") = New_EntNo
                 tmp_Data_Qty_Row.Item("ent_date") = objAddress.T_BILL_DATE
                 tmp_Data_Qty_Row.Item("tr_type") = TABLE_TRTYPE

@@ -130,7 +130,7 @@ Namespace BusinessLogic
         End Function
         Public Sub SaveFinal_ROLL(ByVal P_Dt_Main_Table, ByVal P_EntNo, ByVal P_BtnClick, ByRef p_HasError)
             Dim all_sSQL_Strg As String
-            all_sSQL_Strg = EltaNex.All_sSQL_Strg
+            all_sSQL_Strg = EltaNex.EltaNex.All_sSQL_Strg
             '-------------------
             Dim SqlConn As New SqlClient.SqlConnection(all_sSQL_Strg)
             Dim DmtAdp As New SqlClient.SqlDataAdapter
@@ -186,7 +186,7 @@ Namespace BusinessLogic
         ''' </summary>
         Public Function DataDelete_ROLL(ByVal P_EntNo As Object) As Integer
             Dim all_sSQL_Strg As String
-            all_sSQL_Strg = EltaNex.All_sSQL_Strg
+            all_sSQL_Strg = EltaNex.EltaNex.All_sSQL_Strg
             '-------------------
             Dim SqlConn As New SqlClient.SqlConnection(all_sSQL_Strg)
             Dim DmtAdp As New SqlClient.SqlDataAdapter
