@@ -911,7 +911,7 @@ Namespace BusinessLogic
                     If Not Val(P_Dgv.Item("col_xx_ent", i).Value) = 0 Then
 
                         If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1VOU" Then
-                            SqlCon_Cmd.CommandText = "update T_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & ""
+                            SqlCon_Cmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & ""
                             SqlCon_Cmd.ExecuteNonQuery()
                             ChkUpdateStatusByAdjust = 1
                         ElseIf P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1JVGST" Then
@@ -926,7 +926,7 @@ Namespace BusinessLogic
                         If ChkUpdateStatusByAdjust = 1 Then
                             SqlCon_Cmd.Parameters.Clear()
                             SqlCon_Cmd.Parameters.AddWithValue("@sp_type", "" & P_Dgv.Item("col_sp_type", i).Value)
-                            SqlCon_Cmd.CommandText = "update T_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & " AND SP_TYPE=@sp_type"
+                            SqlCon_Cmd.CommandText = "update T_AGENCY_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & " AND SP_TYPE=@sp_type"
                             SqlCon_Cmd.ExecuteNonQuery()
                             ChkUpdateStatusByAdjust = 0
                         End If

@@ -55,7 +55,7 @@ Public Class BLogic_NNN_T_Agency
             Obj_T_Agency.T_HASTE = tblData.Rows(0)("haste").ToString
             Obj_T_Agency.T_TO_PCS = Val(tblData.Rows(0)("to_pcs").ToString)
             Obj_T_Agency.T_TO_QTY = Val(tblData.Rows(0)("to_qty").ToString)
-            Obj_T_Agency.T_TO_QTY1 = Val(tblData.Rows(0)("sral_no").ToString)
+            Obj_T_Agency.T_TO_QTY1 = Val(tblData.Rows(0)("to_qty1").ToString)
             Obj_T_Agency.T_TO_KGS = Val(tblData.Rows(0)("to_kgs").ToString)
             Obj_T_Agency.T_SUB_TOT = Val(tblData.Rows(0)("sub_tot").ToString)
             Obj_T_Agency.T_NET_TOT = Val(tblData.Rows(0)("net_tot").ToString)

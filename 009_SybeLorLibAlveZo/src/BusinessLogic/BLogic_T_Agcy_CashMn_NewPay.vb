@@ -936,13 +936,13 @@ Public Class BLogic_T_Agcy_CashMn_NewPay
             Dim Sp_Table_Name As String = ""
             Dim iRow As Integer
             ' For each grid row with a nonzero col_xx_ent, clears the adjustment link on the entry
-            ' that number points to. The type in col_sp_type picks T_CASH_MN, T_JV_GST or
+            ' that number points to. The type in col_sp_type picks T_AGENCY_CASH_MN, T_JV_GST or
             ' T_AGENCY_UNADJUST.
             For iRow = 0 To (P_Dgv.Rows.Count - 2)
                 Xx_SpType = P_Dgv("col_sp_type", iRow).Value.ToString.Trim
                 If Val(P_Dgv("col_xx_ent", iRow).Value) <> 0 Then
                     If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1VOU" Then
-                        TSqlCmd.CommandText = "update T_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
+                        TSqlCmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
                         TSqlCmd.ExecuteNonQuery()
                         Flag_Unpaid = 1
                     ElseIf P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1JVGST" Then

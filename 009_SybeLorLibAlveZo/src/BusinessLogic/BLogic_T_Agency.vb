@@ -60,7 +60,7 @@ Public Class BLogic_T_Agency
             objAddress.T_HASTE = Tmp_DataTable.Rows(0).Item("haste").ToString()
             objAddress.T_TO_PCS = Val(Tmp_DataTable.Rows(0).Item("to_pcs").ToString())
             objAddress.T_TO_QTY = Val(Tmp_DataTable.Rows(0).Item("to_qty").ToString())
-            objAddress.T_TO_QTY1 = Val(Tmp_DataTable.Rows(0).Item("sral_no").ToString())
+            objAddress.T_TO_QTY1 = Val(Tmp_DataTable.Rows(0).Item("to_qty1").ToString())
             objAddress.T_TO_KGS = Val(Tmp_DataTable.Rows(0).Item("to_kgs").ToString())
             objAddress.T_SUB_TOT = Val(Tmp_DataTable.Rows(0).Item("sub_tot").ToString())
             objAddress.T_NET_TOT = Val(Tmp_DataTable.Rows(0).Item("net_tot").ToString())

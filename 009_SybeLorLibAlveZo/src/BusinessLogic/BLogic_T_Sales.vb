@@ -64,7 +64,7 @@ Public Class BLogic_T_Sales
                 objAddress.T_HASTE = dt.Rows(0)("haste").ToString
                 objAddress.T_TO_PCS = Val(dt.Rows(0)("to_pcs").ToString)
                 objAddress.T_TO_QTY = Val(dt.Rows(0)("to_qty").ToString)
-                objAddress.T_TO_QTY1 = Val(dt.Rows(0)("sral_no").ToString)
+                objAddress.T_TO_QTY1 = Val(dt.Rows(0)("to_qty1").ToString)
                 objAddress.T_TO_KGS = Val(dt.Rows(0)("to_kgs").ToString)
                 objAddress.T_SUB_TOT = Val(dt.Rows(0)("sub_tot").ToString)
                 objAddress.T_NET_TOT = Val(dt.Rows(0)("net_tot").ToString)

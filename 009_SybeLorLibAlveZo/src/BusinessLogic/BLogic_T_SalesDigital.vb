@@ -63,7 +63,7 @@ Public Class BLogic_T_SalesDigital
             Obj_I_ch1em.T_HASTE = Tbl_GetDatatable.Rows(0)("haste").ToString
             Obj_I_ch1em.T_TO_PCS = Val(Tbl_GetDatatable.Rows(0)("to_pcs").ToString())
             Obj_I_ch1em.T_TO_QTY = Val(Tbl_GetDatatable.Rows(0)("to_qty").ToString())
-            Obj_I_ch1em.T_TO_QTY1 = Val(Tbl_GetDatatable.Rows(0)("sral_no").ToString())
+            Obj_I_ch1em.T_TO_QTY1 = Val(Tbl_GetDatatable.Rows(0)("to_qty1").ToString())
             Obj_I_ch1em.T_TO_KGS = Val(Tbl_GetDatatable.Rows(0)("to_kgs").ToString())
             Obj_I_ch1em.T_SUB_TOT = Val(Tbl_GetDatatable.Rows(0)("sub_tot").ToString())
             Obj_I_ch1em.T_NET_TOT = Val(Tbl_GetDatatable.Rows(0)("net_tot").ToString())

@@ -74,7 +74,7 @@ Public Class BLogic_T_SalesPurchase
             Obj_Item.T_HASTE = P_dt.Rows(0)("haste").ToString
             Obj_Item.T_TO_PCS = Val(P_dt.Rows(0)("to_pcs").ToString)
             Obj_Item.T_TO_QTY = Val(P_dt.Rows(0)("to_qty").ToString)
-            Obj_Item.T_TO_QTY1 = Val(P_dt.Rows(0)("sral_no").ToString)
+            Obj_Item.T_TO_QTY1 = Val(P_dt.Rows(0)("to_qty1").ToString)
             Obj_Item.T_TO_KGS = Val(P_dt.Rows(0)("to_kgs").ToString)
             Obj_Item.T_SUB_TOT = Val(P_dt.Rows(0)("sub_tot").ToString)
             Obj_Item.T_NET_TOT = Val(P_dt.Rows(0)("net_tot").ToString)

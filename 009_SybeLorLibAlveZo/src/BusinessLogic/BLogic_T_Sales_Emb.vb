@@ -74,7 +74,7 @@ Public Class BLogic_T_Sales_Emb
             dataObjRet.T_HASTE = Po_DataTable.Rows(0)("haste").ToString
             dataObjRet.T_TO_PCS = Val(Po_DataTable.Rows(0)("to_pcs").ToString)
             dataObjRet.T_TO_QTY = Val(Po_DataTable.Rows(0)("to_qty").ToString)
-            dataObjRet.T_TO_QTY1 = Val(Po_DataTable.Rows(0)("sral_no").ToString)
+            dataObjRet.T_TO_QTY1 = Val(Po_DataTable.Rows(0)("to_qty1").ToString)
             dataObjRet.T_TO_KGS = Val(Po_DataTable.Rows(0)("to_kgs").ToString)
             dataObjRet.T_SUB_TOT = Val(Po_DataTable.Rows(0)("sub_tot").ToString)
             dataObjRet.T_NET_TOT = Val(Po_DataTable.Rows(0)("net_tot").ToString)

@@ -62,7 +62,7 @@ Public Class BLogic_T_Sales_Return
             objAddress.T_HASTE = tmp_Data_Table.Rows(0).Item("haste").ToString
             objAddress.T_TO_PCS = Val(tmp_Data_Table.Rows(0).Item("to_pcs").ToString)
             objAddress.T_TO_QTY = Val(tmp_Data_Table.Rows(0).Item("to_qty").ToString)
-            objAddress.T_TO_QTY1 = Val(tmp_Data_Table.Rows(0).Item("sral_no").ToString)
+            objAddress.T_TO_QTY1 = Val(tmp_Data_Table.Rows(0).Item("to_qty1").ToString)
             objAddress.T_TO_KGS = Val(tmp_Data_Table.Rows(0).Item("to_kgs").ToString)
             objAddress.T_SUB_TOT = Val(tmp_Data_Table.Rows(0).Item("sub_tot").ToString)
             objAddress.T_NET_TOT = Val(tmp_Data_Table.Rows(0).Item("net_tot").ToString)

@@ -39,7 +39,7 @@ Namespace BusinessLogic
                 objAddress.T_C_V = objData.Rows(0)("c_v").ToString
                 objAddress.T_ATTEND_BY_CD = (Val(objData.Rows(0)("attend_by_cd").ToString))
                 objAddress.T_ATTEND_NXT_CD = (Val(objData.Rows(0)("attend_nxt_cd").ToString))
-                objAddress.T_NEXT_DATE = objData.Rows(0)("ent_date").ToString
+                objAddress.T_NEXT_DATE = objData.Rows(0)("next_date").ToString
                 objAddress.T_STATUS = objData.Rows(0)("status").ToString
 
                 ' SaveDataObj never writes these four columns, so P_Query must supply them.
@@ -102,7 +102,7 @@ Namespace BusinessLogic
                 address("C_V") = (objAddress.T_C_V)
                 address("ATTEND_BY_CD") = (objAddress.T_ATTEND_BY_CD)
                 address("ATTEND_NXT_CD") = (objAddress.T_ATTEND_NXT_CD)
-                address("NEXT_DATE") = (objAddress.T_ENT_DATE)
+                address("NEXT_DATE") = (objAddress.T_NEXT_DATE)
                 address("STATUS") = (objAddress.T_STATUS)
 
                 If objAddress.T_ENT_NO = 0 Then
