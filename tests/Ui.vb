@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Forms are driven on one thread at a time, so test classes do not run side by side.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives controls as a user would under Xvfb, where SendKeys does nothing: each key goes through
 ''' pre-processing and then the focused control's window procedure, as the message loop delivers it.

@@ -13,7 +13,7 @@ Public Class NoEnterColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            If value IsNot Nothing AndAlso Not value.[GetType]().IsAssignableFrom(GetType(NoEnterCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(NoEnterCell).IsAssignableFrom(value.[GetType]()) Then
                 Throw New InvalidCastException("Must be a NoEnterCell")
             End If
             MyBase.CellTemplate = value
