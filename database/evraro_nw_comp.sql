@@ -1,0 +1,1 @@
+evraro.sql
