@@ -252,15 +252,15 @@ static class Sql
     {
         bool text = false, real = false, dates = true;
         long min = 0, max = 0;
-        int scale = 2;
+        int scale = 2, ints = 0;
         foreach (object[] row in rows)
         {
             object v = row[i];
             if (v is string s) { text = true; dates &= Regex.IsMatch(s, @"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}$"); }
             else if (v is double d) { real = true; scale = Math.Max(scale, Places(d)); }
-            else if (v is long l) { min = Math.Min(min, l); max = Math.Max(max, l); }
+            else if (v is long l) { ints++; min = Math.Min(min, l); max = Math.Max(max, l); }
         }
-        if (text) return dates ? new ColType { Kind = 'd' } : new ColType { Kind = 's', Size = 4000 };
+        if (text || !real && ints == 0) return text && dates ? new ColType { Kind = 'd' } : new ColType { Kind = 's', Size = 4000 };
         if (real) return new ColType { Kind = 'n', Prec = 38, Scale = (byte)scale };
         return new ColType { Kind = 'i', Size = min < int.MinValue || max > int.MaxValue ? 8 : 4 };
     }
