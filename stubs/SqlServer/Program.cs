@@ -86,8 +86,7 @@ partial class Session
                 Flush();
             }
         }
-        catch (IOException) { }
-        catch (ObjectDisposedException) { }
+        catch (Exception) { } // a connection that breaks off or sends what this stand-in does not read ends alone
         finally
         {
             if (tx != null) tx.Dispose();
