@@ -301,6 +301,14 @@ partial class Session
                     }
                     return t == 0xE7 || t == 0xEF ? Encoding.Unicode.GetString(b) : Encoding.Latin1.GetString(b);
                 }
+            case 0x63: case 0x23: // ntext, text: SqlClient's form for a statement over 4000 characters
+                {
+                    r.ReadUInt32(); r.ReadBytes(5);
+                    uint len = r.ReadUInt32();
+                    if (len == uint.MaxValue) return DBNull.Value;
+                    byte[] b = r.ReadBytes((int)len);
+                    return t == 0x63 ? Encoding.Unicode.GetString(b) : Encoding.Latin1.GetString(b);
+                }
             default:
                 throw new NotSupportedException("The stand-in takes no parameter of TDS type 0x" + t.ToString("x2"));
         }
