@@ -656,7 +656,7 @@ Public Class BLogic_T_Sales_CommiAgcy
     End Sub
 
     ''' <summary>
-    ''' Deletes the entry's ledger rows for this sp_type and then its header, in one transaction.
+    ''' Deletes the entry's ledger rows for this sp_type, its item line and then its header, in one transaction.
     ''' Returns 1 on commit and 0 on any error, without showing a message.
     ''' </summary>
     Public Function DataDelete_ROLL(ByVal P_EntNo, ByVal P_Dgv) As Integer
@@ -672,11 +672,14 @@ Public Class BLogic_T_Sales_CommiAgcy
 
         Try
             Cm.Transaction = Tr
-            ' The single parameter added here serves both delete statements, since the command
+            ' The single parameter added here serves every delete statement, since the command
             ' object is shared.
             Cm.Parameters.AddWithValue("@ent_no", P_EntNo)
 
             Cm.CommandText = "delete from " & JS_Validation.TABLE_TRANDATA & " where " & ccc_co_query & " and ent_no=@ent_no and sp_type='" & TABLE_SPTYPE & "'"
+            Cm.ExecuteNonQuery()
+
+            Cm.CommandText = "delete from " & TABLE_NAME_DTL & " where " & ccc_co_query & " and ent_no=@ent_no"
             Cm.ExecuteNonQuery()
 
             Cm.CommandText = "delete from " & TABLE_NAME & "     where " & ccc_co_query & " and ent_no=@ent_no"
