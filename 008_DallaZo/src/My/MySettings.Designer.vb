@@ -45,3 +45,14 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+    ' My.Settings, which the auto-save handler above reads.
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.DallaZo.My.MySettings
+            Get
+                Return Global.DallaZo.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
