@@ -522,8 +522,8 @@ Public Class EltaNex
                                ds_accademy.Tables(xtable).Rows(0)("phone_o").ToString + vbCrLf + _
                                "Closing Bal :  " + ds_accademy.Tables(xtable).Rows(0)("cl_bal").ToString + " " + ds_accademy.Tables(xtable).Rows(0)("cl_drcr").ToString + vbCrLf + _
                                "Max Limit   :  " + ds_accademy.Tables(xtable).Rows(0)("max_lvl").ToString + vbCrLf + _
-                               ds_accademy.Tables("VW_AC_MAST").Rows(0)("b_name").ToString + vbCrLf + _
-                               ds_accademy.Tables("VW_AC_MAST").Rows(0)("grac_head").ToString
+                               ds_accademy.Tables(xtable).Rows(0)("b_name").ToString + vbCrLf + _
+                               ds_accademy.Tables(xtable).Rows(0)("grac_head").ToString
             End If
             If lbl_adrs_TF = "T" Then xlbl_adrs.Text = xlbl_adrs1.Text
             da_accademy.Dispose()
