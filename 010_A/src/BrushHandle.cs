@@ -107,5 +107,10 @@ namespace A
 		private IntPtr handle;
 		private TI color;
 		private bool disposed;	
+
+		// Short names (GJ), as the renderer and the skins call them.
+		public static BrushHandle D => Default;
+		public TI G => Color;
+		public IntPtr H => Handle;
 	}
 }

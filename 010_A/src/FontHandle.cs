@@ -147,5 +147,10 @@ namespace A
 		private IntPtr handle;
 		private bool isStock;
 		private bool disposed;
+
+		// Short names (FJ), as the renderer and the skins call them.
+		public IntPtr I => Handle;
+		public static FontHandle J => MenuFont;
+		public static FontHandle L => DefaultFont;
 	}
 }

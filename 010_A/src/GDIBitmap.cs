@@ -670,5 +670,14 @@ namespace A
             get { return this.hBitmap; }
         }
 
+        // Short names (RJ), as the skin parts and painters call them.
+        public bool AB => HasTrueAlpha;
+        public Size BB => Size;
+        public int CB => Width;
+        public int DB => Height;
+        public IntPtr FB => HBitmap;
+        public bool Z => HasTransparent;
+        public void O(RotateFlipType type) => RotateFlip(type);
+
     }//class GdiBitmap
 }//namespace

@@ -531,5 +531,34 @@ namespace A
             return value.ToString();
         }
         #endregion
-    }
+    
+        #region Short names (SJ)
+        // The skin reader (IJ) calls these parsers by their short names.
+        public static int A(string value) => ParseInt(value);
+        public static bool C(string value) => ParseBool(value);
+        public static string D(string value) => ParseString(value);
+        public static Size E(string value) => ParseSize(value);
+        public static EJ F(string value) => ParsePoint(value);
+        public static TI G(string value) => ParseSkinColor(value);
+        public static TelsaNex.Drawing.Margins I(string value) => ParseMargins(value);
+        public static string K(byte[] value) => FormatData(value);
+        public static GdiBitmap L(string value) => ParseGdiBitmap(value);
+        public static FJ P(string value) => ParseSkinFont(value);
+        public static TelsaNex.VisualStyles.BkgrdType R(string value) => ParseBkgrdType(value);
+        public static TelsaNex.VisualStyles.BorderType S(string value) => ParseBorderType(value);
+        public static TelsaNex.VisualStyles.FillType T(string value) => ParseFillType(value);
+        public static TelsaNex.VisualStyles.SizingType U(string value) => ParseSizingType(value);
+        public static TelsaNex.VisualStyles.HorzAlign V(string value) => ParseHorzAlign(value);
+        public static TelsaNex.VisualStyles.ContentAlign W(string value) => ParseContentAlign(value);
+        public static TelsaNex.VisualStyles.VertAlign X(string value) => ParseVertAlign(value);
+        public static TelsaNex.VisualStyles.OffsetType Y(string value) => ParseOffsetType(value);
+        public static TelsaNex.VisualStyles.IconEffect Z(string value) => ParseIconEffect(value);
+        public static TelsaNex.VisualStyles.TextShadowType AB(string value) => ParseTextShadowType(value);
+        public static TelsaNex.VisualStyles.ImageLayout BB(string value) => ParseImageLayout(value);
+        public static TelsaNex.VisualStyles.GlyphType CB(string value) => ParseGlyphType(value);
+        public static TelsaNex.VisualStyles.ImageSelectType DB(string value) => ParseImageSelectType(value);
+        public static TelsaNex.VisualStyles.GlyphFontSizingType EB(string value) => ParseGlyphFontSizing(value);
+        public static TelsaNex.VisualStyles.TrueSizeScalingType FB(string value) => ParseTrueSizeScaling(value);
+        #endregion
+}
 }

@@ -1057,5 +1057,24 @@ namespace A
             Focused = 4,
             Default = 5
         }
-    }
+    
+        #region Short names (MM)
+        // The renderer (HF) and the skin (FG) call these painters by their short names.
+        public static void H(QJ graphics, CO part, DJ bounds, int frame) => DrawBackground(graphics, part, bounds, frame);
+        public static void H(QJ graphics, CO part, DJ bounds, ContentAlignment alignment, int frame) => DrawBackground(graphics, part, bounds, alignment, frame);
+        public static void J(QJ graphics, CO part, DJ bounds, int frame) => DrawGlyph(graphics, part, bounds, frame);
+        public static void K(QJ graphics, CO part, DJ bounds, int frame) => DrawClearedBackground(graphics, part, bounds, frame);
+        public static void L(QJ graphics, CO part, DJ bounds, FJ font, string text, uint flags, bool drawShadow, TI textColor, TI fallbackColor) => DrawText(graphics, part, bounds, font, text, flags, drawShadow, textColor, fallbackColor);
+        public static void L(QJ graphics, CO part, DJ bounds, FJ font, string text, uint flags, bool drawShadow, TI textColor) => DrawText(graphics, part, bounds, font, text, flags, drawShadow, textColor);
+        public static FJ N(CO part) => GetFont(part);
+        public static TI P(CO part, TI defaultColor) => GetTextColor(part, defaultColor);
+        public static void S(QJ graphics, CO part, DJ bounds, string text, FJ font, uint flags) => DrawTextOrFocus(graphics, part, bounds, text, font, flags);
+        public static void T(QJ graphics, CO part, DJ bounds, string text, FJ font, uint flags, int glowSize) => DrawTextOrFocus(graphics, part, bounds, text, font, flags, glowSize);
+        public static RJ U(CO part) => GetImage(part);
+        public static RJ U(CO part, DJ bounds) => GetImage(part, bounds);
+        public static DJ V(CO part) => GetFrameSize(part);
+        public static DJ W(CO part, DJ bounds) => GetGlyphBounds(part, bounds);
+        public static DJ X(CO part) => GetGlyphSize(part);
+        #endregion
+}
 }

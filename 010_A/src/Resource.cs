@@ -68,6 +68,12 @@ namespace A
 		public static V Hand{ get{ return mHand; } } 
 		public static V AppStarting{ get{ return mAppStarting; } } 
 		public static V Help{ get{ return mHelp; } } 
+
+		// Short names (ID): the sizing cursors of a skinned form frame (TH).
+		public static V T => SizeNWSE;
+		public static V U => SizeNESW;
+		public static V V => SizeWE;
+		public static V W => SizeNS;
 		
 	}
 	#endregion
