@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly AP qa;
+        internal static void A(Microsoft.Win32.RegistryKey key) => key.Close();
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly AQ qb;
+        internal static System.Text.Encoding A() => System.Text.Encoding.Default;
     }
 }

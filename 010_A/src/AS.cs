@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly AS qd;
+        internal static string A(string value) => value.Normalize();
     }
 }

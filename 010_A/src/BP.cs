@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly BP qi;
+        internal static void A(string path) => System.IO.File.Delete(path);
     }
 }

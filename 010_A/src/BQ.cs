@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly BQ qj;
+        internal static System.IO.MemoryStream A(byte[] data) => new System.IO.MemoryStream(data);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly BR qk;
+        internal static string A() => System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly BT qm;
+        internal static object A(System.ComponentModel.TypeConverter converter, System.ComponentModel.ITypeDescriptorContext context, System.Globalization.CultureInfo culture, string text) => converter.ConvertFromString(context, culture, text);
     }
 }

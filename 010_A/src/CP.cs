@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly CP qq;
+        internal static bool A(string first, string second, System.StringComparison comparison) => string.Equals(first, second, comparison);
     }
 }

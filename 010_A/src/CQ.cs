@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly CQ qr;
+        internal static System.Exception A(string message) => new System.InvalidOperationException(message);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly CR qs;
+        internal static string A(System.ComponentModel.License license) => license.LicenseKey;
     }
 }

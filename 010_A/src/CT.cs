@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly CT qu;
+        internal static System.ComponentModel.TypeConverter A(System.Type type) => System.ComponentModel.TypeDescriptor.GetConverter(type);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly DP qy;
+        internal static bool A(string first, string second) => string.Equals(first, second);
     }
 }

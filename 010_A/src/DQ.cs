@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly DQ qz;
+        internal static System.Collections.ArrayList A() => new System.Collections.ArrayList();
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly DR ra;
+        internal static System.Exception A(System.Type type, object instance, string message) => new System.ComponentModel.LicenseException(type, instance, message);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly DT rc;
+        internal static char A(string text, int index) => text[index];
     }
 }

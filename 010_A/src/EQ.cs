@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly EQ rh;
+        internal static void A(System.IO.Stream stream) => stream.Flush();
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly EW rn;
+        internal static System.IO.DirectoryInfo A(string path) => System.IO.Directory.CreateDirectory(path);
     }
 }

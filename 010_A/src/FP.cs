@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly FP ro;
+        internal static System.Exception A(int error, string message) => new System.ComponentModel.Win32Exception(error, message);
     }
 }

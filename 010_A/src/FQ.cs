@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly FQ rp;
+        internal static void A(System.IO.Stream stream, byte[] data, int offset, int count) => stream.Write(data, offset, count);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly FR rq;
+        internal static System.IO.Stream A(System.Reflection.Assembly assembly, string name) => assembly.GetManifestResourceStream(name);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly FT rs;
+        internal static System.Globalization.TextInfo A(System.Globalization.CultureInfo culture) => culture.TextInfo;
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly FW rv;
+        internal static System.Reflection.Assembly A(string path) => System.Reflection.Assembly.LoadFrom(path);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly GP rw;
+        internal static int A() => System.Runtime.InteropServices.Marshal.GetLastWin32Error();
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly GQ rx;
+        internal static System.IO.FileStream A(string path) => System.IO.File.Create(path);
     }
 }

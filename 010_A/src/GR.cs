@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly GR ry;
+        internal static System.Reflection.Assembly A() => System.Reflection.Assembly.GetExecutingAssembly();
     }
 }

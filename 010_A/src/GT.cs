@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly GT sa;
+        internal static System.Globalization.CultureInfo A() => System.Globalization.CultureInfo.CurrentCulture;
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly HP se;
+        internal static bool A(System.IntPtr first, System.IntPtr second) => first == second;
     }
 }

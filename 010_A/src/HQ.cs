@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly HQ sf;
+        internal static string A(string directory, string name, string extension) => System.IO.Path.Combine(directory, name + extension);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly HR sg;
+        internal static void A(System.ComponentModel.License license) => license.Dispose();
     }
 }

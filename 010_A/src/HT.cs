@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly HT si;
+        internal static object A(object converter, System.ComponentModel.ITypeDescriptorContext context, System.Globalization.CultureInfo culture, object value) => new System.ComponentModel.ExpandableObjectConverter().ConvertFrom(context, culture, value);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly HW sl;
+        internal static System.Reflection.Assembly A(byte[] image, byte[] symbols) => System.Reflection.Assembly.Load(image, symbols);
     }
 }

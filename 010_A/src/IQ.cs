@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly IQ sn;
+        internal static byte[] A(System.IO.MemoryStream stream) => stream.ToArray();
     }
 }

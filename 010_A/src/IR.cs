@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly IR so;
+        internal static object A(Microsoft.Win32.RegistryKey key, string name) => key.GetValue(name);
     }
 }

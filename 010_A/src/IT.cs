@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly IT sq;
+        internal static object A(object converter, System.ComponentModel.ITypeDescriptorContext context, System.Globalization.CultureInfo culture, object value, System.Type destinationType) => new System.ComponentModel.ExpandableObjectConverter().ConvertTo(context, culture, value, destinationType);
     }
 }

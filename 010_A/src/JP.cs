@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly JP su;
+        internal static string A(string format, object arg) => string.Format(format, arg);
     }
 }

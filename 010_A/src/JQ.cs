@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly JQ sv;
+        internal static void A(System.Drawing.Image image, System.IO.Stream stream, System.Drawing.Imaging.ImageFormat format) => image.Save(stream, format);
     }
 }

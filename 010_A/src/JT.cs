@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly JT sy;
+        internal static object A(System.Reflection.ConstructorInfo ctor, object[] args) => new System.ComponentModel.Design.Serialization.InstanceDescriptor(ctor, args);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly KP tc;
+        internal static bool A(string path) => System.IO.File.Exists(path);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly KQ td;
+        internal static System.Drawing.Imaging.ImageFormat A() => System.Drawing.Imaging.ImageFormat.Png;
     }
 }

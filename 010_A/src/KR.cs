@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly KR te;
+        internal static void A(string text) => System.Windows.Forms.MessageBox.Show(text);
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Protected internal on a sealed class adds nothing beyond internal access.
         /// </summary>
         protected internal static readonly LP tk;
+        internal static System.Array A(System.Collections.ArrayList list, System.Type type) => list.ToArray(type);
     }
 }

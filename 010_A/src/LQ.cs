@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly LQ tl;
+        internal static System.IO.MemoryStream A() => new System.IO.MemoryStream();
     }
 }

@@ -10,5 +10,6 @@ namespace A
         /// Single shared instance slot; callers read it and never replace it.
         /// </summary>
         internal static readonly LT to;
+        internal static int A(ref TelsaNex.Drawing.Margins margins) => margins.Right;
     }
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class NR
 {
 	internal static readonly NR uc = new NR();
+	internal static int A(ref System.DateTime time) => time.Second;
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class OP
 {
 	protected internal static readonly OP ui = new OP();
+	internal static string A(System.IO.TextReader reader) => reader.ReadLine();
 }

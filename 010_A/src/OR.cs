@@ -5,4 +5,5 @@ namespace A;
 internal sealed class OR
 {
 	internal static readonly OR uk = new OR();
+	internal static System.DateTime A() => System.DateTime.Now;
 }

@@ -138,5 +138,9 @@ namespace A {
 
             return invalidateRegionMethod;
         }
+
+        // Short names (L.CM): the skins tell the designer's overlays which area they repainted.
+        public void G(DJ bounds) => this.InvalidateOverlays(bounds);
+        public void G(DJ outer, DJ inner) => this.InvalidateOverlays(outer, inner);
     }
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class PR
 {
 	protected internal static readonly PR us = new PR();
+	internal static void A(Microsoft.Win32.RegistryKey key, string name, object value) => key.SetValue(name, value);
 }

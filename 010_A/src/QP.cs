@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class QP
 {
 	protected internal static readonly QP uy = new QP();
+	internal static string A(string text) => text.Trim();
 }

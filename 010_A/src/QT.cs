@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class QT
 {
 	protected internal static readonly QT vc = new QT();
+	internal static string A(System.ComponentModel.TypeConverter converter, System.ComponentModel.ITypeDescriptorContext context, System.Globalization.CultureInfo culture, object value) => converter.ConvertToString(context, culture, value);
 }

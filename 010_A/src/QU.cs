@@ -5,4 +5,5 @@ namespace A;
 internal sealed class QU
 {
 	internal static readonly QU vd = new QU();
+	internal static int A() => System.Windows.Forms.SystemInformation.VerticalScrollBarArrowHeight;
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class RQ
 {
 	internal static readonly RQ vh = new RQ();
+	internal static string A(char[] chars, int start, int length) => new string(chars, start, length);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class RR
 {
 	protected internal static readonly RR vi = new RR();
+	internal static void A(Microsoft.Win32.RegistryKey key, string name, bool throwOnMissing) => key.DeleteValue(name, throwOnMissing);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class RU
 {
 	internal static readonly RU vl = new RU();
+	internal static int A(int first, int second) => System.Math.Max(first, second);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class SP
 {
 	protected internal static readonly SP vo = new SP();
+	internal static int A(string text, char value) => text.IndexOf(value);
 }

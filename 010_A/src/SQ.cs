@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class SQ
 {
 	protected internal static readonly SQ vp = new SQ();
+	internal static void A(System.Drawing.Image image, System.Drawing.RotateFlipType type) => image.RotateFlip(type);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class SR
 {
 	protected internal static readonly SR vq = new SR();
+	internal static Microsoft.Win32.RegistryKey A(Microsoft.Win32.RegistryKey key, string path) => key.CreateSubKey(path);
 }

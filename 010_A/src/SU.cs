@@ -5,4 +5,5 @@ namespace A;
 internal sealed class SU
 {
 	internal static readonly SU vt = new SU();
+	internal static double A(double value) => System.Math.Round(value);
 }

@@ -5,4 +5,5 @@ namespace A;
 internal sealed class SV
 {
 	internal static readonly SV vu = new SV();
+	internal static System.AppDomain A() => System.AppDomain.CurrentDomain;
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class TP
 {
 	protected internal static readonly TP vw = new TP();
+	internal static int A(System.Collections.ArrayList list, object item) => list.Add(item);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class TQ
 {
 	internal static readonly TQ vx = new TQ();
+	internal static System.Drawing.Bitmap A(int width, int height, int stride, System.Drawing.Imaging.PixelFormat format, System.IntPtr scan0) => new System.Drawing.Bitmap(width, height, stride, format, scan0);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class TT
 {
 	protected internal static readonly TT wa = new TT();
+	internal static object A(System.Collections.IDictionary values, string key) => values[key];
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class TV
 {
 	protected internal static readonly TV wc = new TV();
+	internal static void A(System.Collections.Hashtable table, object key, object value) => table[key] = value;
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class UP
 {
 	internal static readonly UP we = new UP();
+	internal static string A(string text) => text.Trim();
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class UQ
 {
 	internal static readonly UQ wf = new UQ();
+	internal static System.Drawing.Bitmap A(System.IntPtr hBitmap) => System.Drawing.Image.FromHbitmap(hBitmap);
 }

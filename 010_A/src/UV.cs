@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class UV
 {
 	protected internal static readonly UV wk = new UV();
+	internal static void A(System.IO.Stream stream) => stream.Close();
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class VQ
 {
 	internal static readonly VQ wm = new VQ();
+	internal static int A(System.Type type) => System.Runtime.InteropServices.Marshal.SizeOf(type);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class VT
 {
 	internal static readonly VT wp = new VT();
+	internal static System.IntPtr A(ref System.Runtime.InteropServices.GCHandle handle) => handle.AddrOfPinnedObject();
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class VV
 {
 	internal static readonly VV wr = new VV();
+	internal static System.IO.FileStream A(string path, System.IO.FileMode mode, System.IO.FileAccess access) => new System.IO.FileStream(path, mode, access);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class WP
 {
 	internal static readonly WP ws = new WP();
+	internal static string A(string first, string second) => string.Concat(first, second);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class WQ
 {
 	internal static readonly WQ wt = new WQ();
+	internal static string A(string format, object arg0, object arg1) => string.Format(format, arg0, arg1);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class WS
 {
 	internal static readonly WS wv = new WS();
+	internal static bool A(object first, object second) => object.ReferenceEquals(first, second);
 }

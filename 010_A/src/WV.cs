@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class WV
 {
 	protected internal static readonly WV wy = new WV();
+	internal static string[] A(System.Reflection.Assembly assembly) => assembly.GetManifestResourceNames();
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class XO
 {
 	internal static readonly XO wz = new XO();
+	internal static string A(string path) => System.IO.Path.GetFileNameWithoutExtension(path);
 }

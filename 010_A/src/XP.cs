@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class XP
 {
 	protected internal static readonly XP xa = new XP();
+	internal static string A(string text, int start, int length) => text.Substring(start, length);
 }

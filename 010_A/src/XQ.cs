@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class XQ
 {
 	internal static readonly XQ xb = new XQ();
+	internal static void A(ref System.Runtime.InteropServices.GCHandle handle) => handle.Free();
 }

@@ -7,4 +7,5 @@ using System.Windows.Forms;
 internal sealed class XV
 {
 	internal static readonly XV xg = new XV();
+	internal static string A(string first, string second) => System.IO.Path.Combine(first, second);
 }

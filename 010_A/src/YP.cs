@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class YP
 {
 	protected internal static readonly YP xi = new YP();
+	internal static int A(string text) => text.Length;
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class YS
 {
 	internal static readonly YS xl = new YS();
+	internal static bool A(object converter, System.ComponentModel.ITypeDescriptorContext context, System.Type sourceType) => new System.ComponentModel.ExpandableObjectConverter().CanConvertFrom(context, sourceType);
 }

@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class YV
 {
 	internal static readonly YV xo = new YV();
+	internal static string A(string path) => System.IO.Path.GetDirectoryName(path);
 }

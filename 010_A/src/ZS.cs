@@ -7,4 +7,5 @@ using System.Windows.Forms;
 internal sealed class ZS
 {
 	internal static readonly ZS xt = new ZS();
+	internal static bool A(object converter, System.ComponentModel.ITypeDescriptorContext context, System.Type destinationType) => new System.ComponentModel.ExpandableObjectConverter().CanConvertTo(context, destinationType);
 }

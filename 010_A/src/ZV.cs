@@ -6,4 +6,5 @@ using System.Windows.Forms;
 internal sealed class ZV
 {
 	protected internal static readonly ZV xw = new ZV();
+	internal static string A(System.Reflection.Assembly assembly) => assembly.Location;
 }

@@ -182,7 +182,7 @@ internal sealed class ON : L
 		QJ canvas = skin.IB(windowRect.SB);
 		// Excluding the client rectangle keeps the border paint from covering the edit content.
 		CD.J(hdc, clientRect.IB, clientRect.KB, clientRect.LB, clientRect.MB);
-		skin.VB(canvas, windowRect, global::AquaControlLibrary.TL.A);
+		skin.VB(canvas, windowRect, global::A.TL.A);
 		canvas.XB(hdc);
 		CD.zi(hdc, System.IntPtr.Zero);
 		CD.F(m.HWnd, hdc);

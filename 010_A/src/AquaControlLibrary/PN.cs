@@ -170,11 +170,11 @@ internal sealed class PN : NB, S
 			TabControl tabControl = tabPage.Parent as TabControl;
 			if (tabControl != null)
 			{
-				skin.IC(canvas, bounds, clipRect, global::AquaControlLibrary.PL.A, tabControl.Alignment);
+				skin.IC(canvas, bounds, clipRect, global::A.PL.A, tabControl.Alignment);
 			}
 			else
 			{
-				skin.IC(canvas, bounds, clipRect, global::AquaControlLibrary.PL.A, System.Windows.Forms.TabAlignment.Top);
+				skin.IC(canvas, bounds, clipRect, global::A.PL.A, System.Windows.Forms.TabAlignment.Top);
 			}
 		}
 		else if (backColor.FB)

@@ -57,11 +57,11 @@ namespace AquaSkin {
 				if(!CD.yx(msg.A)) type = DL.D;
 				// Parts are drawn into the off-screen buffer in this order, so the thumb (ZJ.C)
 				// ends up on top of the track pieces.
-				renderer.ID(rend, _me.ZD, global::AquaSkin.ZJ.A, type);
-				renderer.ID(rend, _me.AE, global::AquaSkin.ZJ.B, type);
-				renderer.ID(rend, _me.DE, global::AquaSkin.ZJ.E, type);
-				renderer.ID(rend, _me.EE, global::AquaSkin.ZJ.F, type);
-				renderer.ID(rend, _me.BE, global::AquaSkin.ZJ.C, type);
+				renderer.ID(rend, _me.ZD, global::A.ZJ.A, type);
+				renderer.ID(rend, _me.AE, global::A.ZJ.B, type);
+				renderer.ID(rend, _me.DE, global::A.ZJ.E, type);
+				renderer.ID(rend, _me.EE, global::A.ZJ.F, type);
+				renderer.ID(rend, _me.BE, global::A.ZJ.C, type);
 				rend.XB(hdc, rect);
 			}
 			CD.yq(msg.A, ref paint);
@@ -127,7 +127,7 @@ namespace AquaSkin {
 			base.QJ(ref msg);
 			// The new client size comes packed in lParam and is turned into a rectangle at the
 			// origin for the part layout.
-			Size borders = global::AquaSkin.EJ.D(J.H(msg.B));
+			Size borders = global::A.EJ.D(J.H(msg.B));
 			_me.DD(new DJ(borders));
 		}
 		private void WndProc_SETFOCUS(ref a.N msg) {
@@ -172,7 +172,7 @@ namespace AquaSkin {
 			} else if(!drag_offset.I && capture == a.O.B) {
 				// Example: grabbing the thumb 5 px below its top and moving to y=40 puts its top
 				// at y=35.
-				_me.RD(global::AquaSkin.EJ.H(point, global::AquaSkin.EJ.D(drag_offset)));
+				_me.RD(global::A.EJ.H(point, global::A.EJ.D(drag_offset)));
 				PaintPart(TG.D, DL.C);
 				// A drag reports only SB_THUMBTRACK, with the track position taken from YD after
 				// RD.
@@ -192,7 +192,7 @@ namespace AquaSkin {
 				return;
 			}
 			// Remembers where inside the thumb it was grabbed so it does not jump to the pointer.
-			drag_offset = global::AquaSkin.EJ.H(point, global::AquaSkin.EJ.D(_me.BE.OB));
+			drag_offset = global::A.EJ.H(point, global::A.EJ.D(_me.BE.OB));
 			CD.H(msg.A);
 		}
 		private void WndProc_LBUTTONUP(ref a.N msg) {
@@ -201,7 +201,7 @@ namespace AquaSkin {
 			// Only a thumb drag resets drag_offset and releases capture, because only the thumb
 			// path set them.
 			if(!drag_offset.I) {
-				drag_offset = global::AquaSkin.EJ.J;
+				drag_offset = global::A.EJ.J;
 				CD.F();
 			}
 			PaintPart(hover, DL.B);
@@ -247,30 +247,30 @@ namespace AquaSkin {
 			IntPtr real_target = CD.F(this.OJ);
 			DJ w = J.Y(this.OJ);
 			QJ rend = renderer.IB(w.SB);
-			DJ rect = global::AquaSkin.DJ.K;
+			DJ rect = global::A.DJ.K;
 			switch(part) {
 				case TG.B:
 					rect = _me.ZD;
-					renderer.ID(rend, rect, global::AquaSkin.ZJ.A, process);
+					renderer.ID(rend, rect, global::A.ZJ.A, process);
 					break;
 				case TG.C:
 					rect = _me.AE;
-					renderer.ID(rend, rect, global::AquaSkin.ZJ.B, process);
+					renderer.ID(rend, rect, global::A.ZJ.B, process);
 					break;
 				case TG.D:
 					// The thumb and track share CE, so both track halves are redrawn first to
 					// clear the old thumb image.
 					rect = _me.CE;
-					renderer.ID(rend, _me.DE, global::AquaSkin.ZJ.E, DL.A);
-					renderer.ID(rend, _me.EE, global::AquaSkin.ZJ.F, DL.A);
-					renderer.ID(rend, _me.BE, global::AquaSkin.ZJ.C, process);
+					renderer.ID(rend, _me.DE, global::A.ZJ.E, DL.A);
+					renderer.ID(rend, _me.EE, global::A.ZJ.F, DL.A);
+					renderer.ID(rend, _me.BE, global::A.ZJ.C, process);
 					break;
 				case TG.E:
 				case TG.F:
 					rect = _me.CE;
-					renderer.ID(rend, _me.DE, global::AquaSkin.ZJ.E, process);
-					renderer.ID(rend, _me.EE, global::AquaSkin.ZJ.F, process);
-					renderer.ID(rend, _me.BE, global::AquaSkin.ZJ.C, DL.A);
+					renderer.ID(rend, _me.DE, global::A.ZJ.E, process);
+					renderer.ID(rend, _me.EE, global::A.ZJ.F, process);
+					renderer.ID(rend, _me.BE, global::A.ZJ.C, DL.A);
 					break;
 			}
 			rend.XB(real_target, rect);

@@ -43,7 +43,7 @@ namespace AquaSkin {
 			PL(ref msg);
 			if(paint_single_border) {
 				IntPtr real_target = CD.F(msg.HWnd);
-				DJ state = global::AquaSkin.J.Y(msg.HWnd);
+				DJ state = global::A.J.Y(msg.HWnd);
 				QJ rend = renderer.IB(state.SB);
 				rend.Y(real_target);
 				rend.JB(state, ((D)renderer).JB(CH.G));
@@ -166,10 +166,10 @@ namespace AquaSkin {
 			base.VJ(hwnd);
 			// Restores the scroll-bar styles on the window before the base layout reads them.
 			if(UO.HE || VO.HE) {
-				int wnd_ex = global::AquaSkin.J.D(OJ, GWL_STYLE);
+				int wnd_ex = global::A.J.D(OJ, GWL_STYLE);
 				if(UO.HE)  wnd_ex |= WS_VSCROLL;
 				if(VO.HE)   wnd_ex |= WS_HSCROLL;
-				global::AquaSkin.J.G(OJ, GWL_STYLE, wnd_ex);
+				global::A.J.G(OJ, GWL_STYLE, wnd_ex);
 			}
 			UL();
 			YJ();
@@ -199,7 +199,7 @@ namespace AquaSkin {
 		}
 		protected override void UK(KH settings) {
 			base.UK(settings);
-			int wnd_ex = global::AquaSkin.J.D(OJ, GWL_STYLE);
+			int wnd_ex = global::A.J.D(OJ, GWL_STYLE);
 			settings.JD.HE = !((wnd_ex & WS_VSCROLL) == 0);
 			settings.HD.HE = !((wnd_ex & WS_HSCROLL) == 0);
 
@@ -220,7 +220,7 @@ namespace AquaSkin {
 		}
 		protected override void SK(QJ features, DJ bounds, IntPtr hdc) {
 			if(target.BorderStyle == BorderStyle.Fixed3D) {
-				renderer.VB(features, bounds, global::AquaSkin.BL.A);
+				renderer.VB(features, bounds, global::A.BL.A);
 			} else if(target.BorderStyle == BorderStyle.FixedSingle && !paint_single_border)
 				features.JB(bounds, ((D)renderer).JB(CH.G));
 			base.SK(features, bounds, hdc);

@@ -41,7 +41,7 @@ namespace SkinLoading {
     /// A native file parser
     /// </summary>
     /// <remarks>This class deal with the skin data in a skin file</remarks>
-    internal sealed class SkinPackage : A, IDisposable {
+    internal sealed class SkinPackage : global::A.A, IDisposable {
         #region "Variable"
         
         #region "Variable"
@@ -87,6 +87,12 @@ namespace SkinLoading {
         /// Bitmap list
         /// </summary>
         public ResourceCache Resources { get { return resources; } }
+
+        // The skin source (A) that the skin reader (IJ) copies from.
+        string global::A.A.K => Kind;
+        NI global::A.A.L => Info;
+        JD global::A.A.M => Sections;
+        LD global::A.A.N => Resources;
 
         #endregion
 

@@ -1,0 +1,244 @@
+using System;
+using System.Windows.Forms;
+
+namespace A
+{
+    /// <summary>
+    /// Base of the skins of native windows (windows without a managed control), known by their
+    /// handle. The window is subclassed once the skin is given its skin object (GJ); every
+    /// message then goes through QJ as an N, and PL hands one on to the window's own procedure.
+    /// </summary>
+    internal abstract class a : NativeWindow, K
+    {
+        private const int WM_NCDESTROY = 0x82;
+
+        private readonly IntPtr window;
+        private object skin;
+        private bool enabled = true;
+        private bool mode;
+        private bool disposed;
+
+        /// <summary>A window message: A the window, B lParam, C wParam, D the result, ac the message number.</summary>
+        internal struct N
+        {
+            public IntPtr A;
+            public IntPtr B;
+            public IntPtr C;
+            public IntPtr D;
+            public int ac;
+        }
+
+        /// <summary>What the mouse has captured (used as flags).</summary>
+        [Flags]
+        internal enum O
+        {
+            A = 1,
+            B = 2
+        }
+
+        protected a(IntPtr window)
+        {
+            this.window = window;
+        }
+
+        /// <summary>Raised when the window is destroyed.</summary>
+        public event EventHandler P;
+
+        void K.DJ(bool value)
+        {
+            this.enabled = value;
+            if (value)
+            {
+                this.Attach();
+            }
+            else
+            {
+                this.EJ();
+            }
+        }
+
+        /// <summary>Gives the window back to its own procedure.</summary>
+        public virtual void EJ()
+        {
+            if (this.Handle != IntPtr.Zero)
+            {
+                IntPtr handle = this.Handle;
+                this.VJ(handle);
+                this.ReleaseHandle();
+            }
+        }
+
+        /// <summary>The skin changed: everything is drawn again.</summary>
+        public virtual void FJ()
+        {
+            this.RM();
+        }
+
+        /// <summary>The skin object; setting it starts the skinning.</summary>
+        public virtual object GJ
+        {
+            get => this.skin;
+            set
+            {
+                this.skin = value;
+                if (this.Handle == IntPtr.Zero)
+                {
+                    this.Attach();
+                }
+                else
+                {
+                    this.FJ();
+                }
+            }
+        }
+
+        public bool HJ => this.skin != null && this.enabled && !this.disposed;
+
+        public virtual bool IJ => false;
+
+        public virtual bool JJ => false;
+
+        public bool KJ => this.disposed;
+
+        public virtual bool LJ => false;
+
+        public bool MJ
+        {
+            get => this.mode;
+            set => this.mode = value;
+        }
+
+        /// <summary>The window is subclassed.</summary>
+        public bool NJ => this.Handle != IntPtr.Zero;
+
+        /// <summary>The window's handle (also before it is subclassed).</summary>
+        public IntPtr OJ => this.window;
+
+        public Control PJ => null;
+
+        public void Dispose()
+        {
+            this.RJ(true);
+            GC.SuppressFinalize(this);
+        }
+
+        /// <summary>Every message of the window; the default hands it on.</summary>
+        protected virtual void QJ(ref N message)
+        {
+            this.PL(ref message);
+        }
+
+        /// <summary>Hands a message on to the window's own procedure.</summary>
+        protected void PL(ref N message)
+        {
+            Message m = Message.Create(message.A, message.ac, message.C, message.B);
+            base.WndProc(ref m);
+            message.D = m.Result;
+        }
+
+        protected virtual void RJ(bool disposing)
+        {
+            if (disposing && !this.disposed)
+            {
+                this.EJ();
+                this.skin = null;
+                this.disposed = true;
+            }
+        }
+
+        /// <summary>The window has been subclassed.</summary>
+        protected virtual void UJ(IntPtr handle)
+        {
+        }
+
+        /// <summary>The window is being given back.</summary>
+        protected virtual void VJ(IntPtr handle)
+        {
+        }
+
+        /// <summary>Redraws the window, its frame and its children now.</summary>
+        protected void RM()
+        {
+            CD.D(this.window, IntPtr.Zero, IntPtr.Zero, 0x585u);
+        }
+
+        /// <summary>Gives the window its visual style back (true) or takes it away (false).</summary>
+        protected void WL(bool useTheme)
+        {
+            if (useTheme)
+            {
+                CD.O(this.window, IntPtr.Zero, IntPtr.Zero);
+            }
+            else
+            {
+                CD.N(this.window, string.Empty, string.Empty);
+            }
+        }
+
+        /// <summary>Brings the skin up to date after its dialog was shown: everything is drawn again.</summary>
+        internal void XJ()
+        {
+            this.FJ();
+        }
+
+        /// <summary>Marks the client area for painting.</summary>
+        protected void YJ()
+        {
+            CD.I(this.window, IntPtr.Zero, true);
+        }
+
+        /// <summary>Paints the window now.</summary>
+        protected void ZJ()
+        {
+            CD.D(this.window, IntPtr.Zero, IntPtr.Zero, 0x105u);
+        }
+
+        /// <summary>
+        /// Paints the parent window's background into the canvas, shifted so that it lines up
+        /// with this window at bounds.
+        /// </summary>
+        protected void ZL(QJ canvas, DJ bounds, DJ clip)
+        {
+            IntPtr parent = CD.zf(this.window);
+            if (parent == IntPtr.Zero)
+            {
+                return;
+            }
+            DJ own = global::A.J.V(this.window);
+            CD.XB origin = new CD.XB(own.IB, own.KB);
+            CD.A(parent, ref origin);
+            int x = bounds.IB - origin.A;
+            int y = bounds.KB - origin.B;
+            canvas.EB(clip);
+            canvas.FB(x, y);
+            CD.za(parent, 0x14u, canvas.JC, IntPtr.Zero);
+            CD.za(parent, 0x318u, canvas.JC, new IntPtr(4));
+            canvas.FB(-x, -y);
+        }
+
+        protected override void WndProc(ref Message m)
+        {
+            N message = new N();
+            message.A = m.HWnd;
+            message.B = m.LParam;
+            message.C = m.WParam;
+            message.D = m.Result;
+            message.ac = m.Msg;
+            this.QJ(ref message);
+            m.Result = message.D;
+            if (m.Msg == WM_NCDESTROY)
+            {
+                this.P?.Invoke(this, EventArgs.Empty);
+            }
+        }
+
+        private void Attach()
+        {
+            if (this.enabled && this.skin != null && !this.disposed && this.Handle == IntPtr.Zero && this.window != IntPtr.Zero)
+            {
+                this.AssignHandle(this.window);
+                this.UJ(this.window);
+            }
+        }
+    }
+}
