@@ -29,5 +29,8 @@ namespace A
 				return this.handle;
 			}
 		}
+
+		// Short name (LN): the icon handle a skinned caption draws.
+		public IntPtr B => this.Handle;
 	}
 }
