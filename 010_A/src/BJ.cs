@@ -61,7 +61,7 @@ namespace A {
                     // that the default background drawing is skipped.
                     m.D = new IntPtr(0x74);
                 } else if (customDraw.hd == 0x10001) {
-                    if (customDraw.hf.A) {
+                    if (customDraw.hf.A != 0) {
                         QJ graphics = this.skin.IB(this.headerBounds.Size);
                         graphics.Y(customDraw.he);
                         // The item spec arrives in a pointer-sized field; converting through Int64
@@ -260,7 +260,7 @@ namespace A {
         }
 
         private int GetItemCount() {
-            return CD.A(base.OJ, 0x1200, 0, 0);
+            return CD.A(base.OJ, 0x1200u, 0, 0);
         }
 
         private IntPtr GetImageList() {

@@ -587,5 +587,25 @@ namespace A {
                 this.D = this.B + value;
             }
         }
+
+        // Conversions and tests as the skins call them.
+        public static DJ H(Rectangle rect) {
+            return rect;
+        }
+
+        public static Rectangle H(DJ rect) {
+            return rect;
+        }
+
+        public static DJ H(Size size) {
+            return new DJ(size);
+        }
+
+        /// <summary>
+        /// True when the two rectangles overlap; rectangles that only touch do not.
+        /// </summary>
+        public static bool F(DJ first, DJ second) {
+            return first.A < second.C && second.A < first.C && first.B < second.D && second.B < first.D;
+        }
     }
 }

@@ -179,5 +179,15 @@ namespace A {
                 this.B = value;
             }
         }
+
+        // Conversions as the skins call them: D hands a point on as a size or point value (EJ
+        // converts to both), H is the offset from one point to another.
+        public static EJ D(EJ point) {
+            return point;
+        }
+
+        public static EJ H(EJ point, EJ origin) {
+            return point - origin;
+        }
     }
 }

@@ -88,7 +88,7 @@ namespace A
         public void Dispose()
         {
             DB(true);
-            GC.SuppressFinalize(this);
+            System.GC.SuppressFinalize(this);
         }
 
         /// <summary>

@@ -125,7 +125,7 @@ namespace A
 		protected override void UJ(IntPtr handle)
 		{
 			base.UJ(handle);
-			VH vh = VH.T;
+			var vh = VH.T;
 		}
 
 		/// <summary>

@@ -1208,7 +1208,7 @@ namespace A {
 				// Button size comes from the image, divided by the frame count along the dimension
 				// given by IJ. Without an image it falls back to the caption metric minus 4.
 				if( element.SG != null ) {
-					if( element.IJ == KeepSourceSize.Dim2 ) {
+					if( element.IJ == default ) {
 						return new( element.SG.CB, element.SG.DB / element.PF );
 					}
 					return new( element.SG.CB / element.PF, element.SG.DB );
@@ -1226,7 +1226,7 @@ namespace A {
 			get {
 				CO element = this.skin.FC.F[ 18 ];
 				if( element.SG != null ) {
-					if( element.IJ != KeepSourceSize.Dim2 ) {
+					if( element.IJ != default ) {
 						return new( element.SG.CB / element.PF, element.SG.DB );
 					}
 					return new( element.SG.CB, element.SG.DB / element.PF );

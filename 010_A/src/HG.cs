@@ -317,7 +317,7 @@ namespace A {
         canvas.NB(clip, backColor);
       }
       if (radioButton.BackgroundImage != null) {
-        AM(canvas, bounds, clip, EJ.J);
+        AM(canvas, bounds, clip, global::A.EJ.J);
       }
       DJ content = bounds;
       Padding padding = radioButton.Padding;

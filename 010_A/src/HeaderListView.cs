@@ -170,6 +170,12 @@ namespace A
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			remove{m_EventListViewEventHandler -= value;}
 		}
+		// JB's name for the same event.
+		event JM JB.FC
+		{
+			add{HeaderCreatedEvent += value;}
+			remove{HeaderCreatedEvent -= value;}
+		}
 
 		void ListViewEvent(object sender,KM e)
 		{
@@ -251,7 +257,7 @@ namespace A
 		protected override void SK(QJ g,DJ rc, nint hWnd)
 		{
 			if(mListView.BorderStyle == BorderStyle.Fixed3D)
-				m_stencil.VB(g,rc,XK.A);
+				m_stencil.VB(g,rc,global::A.XK.A);
 			else if(mListView.BorderStyle == BorderStyle.FixedSingle)
 				g.JB(rc,TI.O);
 

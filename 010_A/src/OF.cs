@@ -276,7 +276,7 @@ namespace A
 			}
 			else
 			{
-				this.font = global::A.FJ.L;
+				this.font = global::A.FontHandle.L;
 			}
 			this.YJ();
 		}

@@ -273,17 +273,17 @@ namespace A {
 
 		private int GetFocusedIndex()
 		{
-			return CD.A(this.OJ, 0x132f, 0, 0);
+			return CD.A(this.OJ, 0x132fu, 0, 0);
 		}
 
 		private int GetSelectedIndex()
 		{
-			return CD.A(this.OJ, 0x130b, 0, 0);
+			return CD.A(this.OJ, 0x130bu, 0, 0);
 		}
 
 		private int GetTabCount()
 		{
-			return CD.A(this.OJ, 0x1304, 0, 0);
+			return CD.A(this.OJ, 0x1304u, 0, 0);
 		}
 
 		private DJ GetTabRect(int index)

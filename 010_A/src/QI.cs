@@ -74,7 +74,7 @@ namespace A
 			{
 				CD.UC bi = (CD.UC)Marshal.PtrToStructure(message.B, typeof(CD.UC));
 				// Acts only at draw stage 1, with a device context and a valid rectangle.
-				if (bi.hd == 1 && bi.he != System.IntPtr.Zero && bi.hf.A)
+				if (bi.hd == 1 && bi.he != System.IntPtr.Zero && bi.hf.A != 0)
 					CD.A(bi.he, ref bi.hf, oHandler.AC.H);
 			}
 		}

@@ -318,7 +318,7 @@ namespace A
                 grid.InvalidateCell(e.ColumnIndex, e.RowIndex);
                 return;
             }
-            hotCell = EJ.J;
+            hotCell = global::A.EJ.J;
         }
 
         private void OnCellMouseLeave(object sender, DataGridViewCellEventArgs e)
@@ -333,7 +333,7 @@ namespace A
             {
                 grid.InvalidateCell(e.ColumnIndex, e.RowIndex);
             }
-            hotCell = EJ.J;
+            hotCell = global::A.EJ.J;
         }
 
         private void OnCellMouseDown(object sender, DataGridViewCellMouseEventArgs e)

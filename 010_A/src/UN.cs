@@ -194,7 +194,7 @@ namespace A {
 					}
 					else if (part == TBCD_CHANNEL) {
 
-						if (draw.hf.A) {
+						if (draw.hf.A != 0) {
 
 							DJ channel = global::A.J.M(draw.hf);
 
@@ -224,7 +224,7 @@ namespace A {
 					}
 					else if (part == TBCD_THUMB) {
 
-						if (draw.hf.A) {
+						if (draw.hf.A != 0) {
 
 							DJ thumb = global::A.J.M(draw.hf);
 
@@ -277,16 +277,16 @@ namespace A {
 							Int32 itemState = draw.hg;
 
 							if (!this.trackBar.Enabled) {
-								state = SL.E;
+								state = global::A.SL.E;
 							}
 							else if ((itemState & CDIS_SELECTED) != 0) {
-								state = SL.C;
+								state = global::A.SL.C;
 							}
 							else if (this.trackBar.Focused) {
-								state = SL.D;
+								state = global::A.SL.D;
 							}
 							else {
-								state = SL.A;
+								state = global::A.SL.A;
 							}
 
 							this.renderer.UC(canvas, thumb, thumbStyle, state);

@@ -282,7 +282,7 @@ namespace A
 			}
 			if (this.groupBox.BackgroundImage!=null)
 			{
-				this.AM(canvas, bounds, clip, EJ.J);
+				this.AM(canvas, bounds, clip, global::A.EJ.J);
 			}
 			// 272 is the base text format. Adding 1048576 (DT_HIDEPREFIX) hides mnemonic
 			// underlines, and that happens only when MJ is off.

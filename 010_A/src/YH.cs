@@ -398,7 +398,7 @@ namespace A
             // The focus flag starts true only if this window already owns focus when it is
             // attached.
             focused = (IntPtr)CD.ze() == OJ;
-            checkState = CD.A(A, 240, 0, 0);            // BM_GETCHECK
+            checkState = CD.A(A, 240u, 0, 0);            // BM_GETCHECK
         }
     }
 }

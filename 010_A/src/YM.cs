@@ -72,7 +72,7 @@ namespace A {
 				// the skin brush.
 				if (customDraw.hd==1) {
 					if (!customDraw.he.Equals(System.IntPtr.Zero)) {
-						if (customDraw.hf.A) {
+						if (customDraw.hf.A != 0) {
 							CD.A(customDraw.he, ref customDraw.hf, this.skin.AC.H);
 						}
 					}

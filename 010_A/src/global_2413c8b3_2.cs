@@ -589,7 +589,7 @@ namespace A
 		private void OnSize(ref System.Windows.Forms.Message m)
 		{
 			base.QJ(ref m);
-			System.Drawing.Size size = EJ.D(J.H(m.LParam));
+			System.Drawing.Size size = global::A.EJ.D(J.H(m.LParam));
 			layout.DD(new DJ(size));
 		}
 
@@ -650,7 +650,7 @@ namespace A
 			{
 				// The thumb follows the cursor minus the grab offset recorded on mouse down, so it
 				// does not jump to the pointer.
-				layout.RD(EJ.H(point, EJ.D(dragOffset)));
+				layout.RD(global::A.EJ.H(point, global::A.EJ.D(dragOffset)));
 				RedrawPart(TG.D, DL.C);
 				int trackValue = layout.YD;
 				// THUMBTRACK is sent only when the track value actually changes, which avoids
@@ -681,7 +681,7 @@ namespace A
 			{
 				// The offset is the distance from the thumb's origin to the press point, for
 				// example a press at 40 with the thumb at 30 gives 10.
-				dragOffset = EJ.H(point, EJ.D(layout.BE.OB));
+				dragOffset = global::A.EJ.H(point, global::A.EJ.D(layout.BE.OB));
 				NotifyScroll(hotPart, false);
 			}
 		}
@@ -734,11 +734,11 @@ namespace A
 			{
 				state = DL.D;
 			}
-			theme.ID(canvas, layout.ZD, ZJ.A, state);
-			theme.ID(canvas, layout.AE, ZJ.B, state);
-			theme.ID(canvas, layout.DE, ZJ.E, state);
-			theme.ID(canvas, layout.EE, ZJ.F, state);
-			theme.ID(canvas, layout.BE, ZJ.C, state);
+			theme.ID(canvas, layout.ZD, global::A.ZJ.A, state);
+			theme.ID(canvas, layout.AE, global::A.ZJ.B, state);
+			theme.ID(canvas, layout.DE, global::A.ZJ.E, state);
+			theme.ID(canvas, layout.EE, global::A.ZJ.F, state);
+			theme.ID(canvas, layout.BE, global::A.ZJ.C, state);
 			// The focus cue is drawn only when the thumb rectangle is not empty.
 			if (hasFocus && !layout.BE.I)
 			{
@@ -775,24 +775,24 @@ namespace A
 			{
 			case TG.B:
 				r = layout.ZD;
-				theme.ID(canvas, r, ZJ.A, state);
+				theme.ID(canvas, r, global::A.ZJ.A, state);
 				break;
 			case TG.C:
 				r = layout.AE;
-				theme.ID(canvas, r, ZJ.B, state);
+				theme.ID(canvas, r, global::A.ZJ.B, state);
 				break;
 			case TG.D:
 				r = layout.CE;
-				theme.ID(canvas, layout.DE, ZJ.E, DL.A);
-				theme.ID(canvas, layout.EE, ZJ.F, DL.A);
-				theme.ID(canvas, layout.BE, ZJ.C, state);
+				theme.ID(canvas, layout.DE, global::A.ZJ.E, DL.A);
+				theme.ID(canvas, layout.EE, global::A.ZJ.F, DL.A);
+				theme.ID(canvas, layout.BE, global::A.ZJ.C, state);
 				break;
 			case TG.E:
 			case TG.F:
 				r = layout.CE;
-				theme.ID(canvas, layout.DE, ZJ.E, state);
-				theme.ID(canvas, layout.EE, ZJ.F, state);
-				theme.ID(canvas, layout.BE, ZJ.C, DL.A);
+				theme.ID(canvas, layout.DE, global::A.ZJ.E, state);
+				theme.ID(canvas, layout.EE, global::A.ZJ.F, state);
+				theme.ID(canvas, layout.BE, global::A.ZJ.C, DL.A);
 				break;
 			}
 			canvas.XB(hdc, r);

@@ -72,7 +72,7 @@ namespace AquaSkin {
 					} else if(item == TBCD_CHANNEL) {
 						// An empty part rectangle draws nothing, but the default drawing is still
 						// skipped.
-						if(iex.hf.A) {
+						if(iex.hf.A != 0) {
 							DJ bounds = J.M(iex.hf);
 							IK orientation;
 							// The orientation comes from the style cached at attach time, so later
@@ -84,7 +84,7 @@ namespace AquaSkin {
 						}
 						msg.D = new IntPtr(CDRF_SKIPDEFAULT);
 					} else if(item == TBCD_THUMB) {
-						if(iex.hf.A) {
+						if(iex.hf.A != 0) {
 							DJ bounds = J.M(iex.hf);
 							IK thumb;
 							if((style & TBS_VERT) != 0) {

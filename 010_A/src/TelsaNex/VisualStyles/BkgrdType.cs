@@ -8,5 +8,6 @@ internal enum BkgrdType
     Undefined = -1,
     ImageFile,
     BorderFill,
-    None
+    None,
+    Transparent
 }
