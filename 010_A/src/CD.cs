@@ -4011,5 +4011,35 @@ namespace A
 
         [DllImport("dwmapi.dll", EntryPoint = "DwmSetWindowAttribute", ExactSpelling = true)]
         public static extern IntPtr zk(IntPtr A, uint B, ref int C, uint D);
+
+        // Readable names of the same calls (UnsafeNativeMethods), as the readable skins use them.
+        public struct PAINTSTRUCT
+        {
+            internal KC native;
+
+            public WB rcPaint => this.native.fr;
+        }
+
+        public static IntPtr BeginPaint(IntPtr hWnd, out PAINTSTRUCT paint)
+        {
+            paint = new PAINTSTRUCT();
+            return A(hWnd, out paint.native);
+        }
+
+        public static bool EndPaint(IntPtr hWnd, ref PAINTSTRUCT paint) => yq(hWnd, ref paint.native);
+        public static IntPtr GetWindowDC(IntPtr hWnd) => E(hWnd);
+        public static int ReleaseDC(IntPtr hWnd, IntPtr hdc) => F(hWnd, hdc);
+        public static IntPtr GetAncestor(IntPtr hWnd, uint flags) => E(hWnd, flags);
+        public static bool IsWindowVisible(IntPtr hWnd) => zb(hWnd);
+        public static bool PostMessage(IntPtr hWnd, uint message, IntPtr wParam, IntPtr lParam) => C(hWnd, message, wParam, lParam);
+        public static int SendMessage(IntPtr hWnd, uint message, int wParam, uint lParam) => A(hWnd, message, wParam, unchecked((int)lParam));
+        public static IntPtr SendMessage(IntPtr hWnd, uint message, int wParam, IntPtr lParam) => B(hWnd, message, wParam, lParam);
+        public static UIntPtr SetTimer(IntPtr hWnd, UIntPtr id, int interval, IntPtr callback) => G(hWnd, id, interval, callback);
+        public static bool KillTimer(IntPtr hWnd, UIntPtr id) => A(hWnd, id);
+        public static IntPtr SetCapture(IntPtr hWnd) => H(hWnd);
+        public static bool ReleaseCapture() => F();
+        public static int SetTextColor(IntPtr hdc, int color) => Q(hdc, color);
+        public static int SetBkColor(IntPtr hdc, int color) => P(hdc, color);
+        public static bool TransparentBlt(IntPtr hdc, int x, int y, int width, int height, IntPtr source, int sourceX, int sourceY, int sourceWidth, int sourceHeight, int transparent) => E(hdc, x, y, width, height, source, sourceX, sourceY, sourceWidth, sourceHeight, transparent);
     }
 }

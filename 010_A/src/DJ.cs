@@ -588,6 +588,19 @@ namespace A {
             }
         }
 
+        // Readable names of the same rectangle (DisplayObject).
+        public int Width => this.TB;
+        public int Height => this.UB;
+        public Size Size => this.SB;
+        public bool IsValid => this.J;
+        public bool IsEmpty => this.I;
+        public EJ Location => this.NB;
+        public static DJ Empty => K;
+        public void Deflate(int amount) => this.Q(amount);
+        public void Deflate(int left, int top, int right, int bottom) => this.Q(left, top, right, bottom);
+        public static Rectangle ToRectangle(DJ rect) => rect;
+        public static DJ CreateDisplayObject(Rectangle rect) => rect;
+
         // Conversions and tests as the skins call them.
         public static DJ H(Rectangle rect) {
             return rect;

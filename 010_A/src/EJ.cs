@@ -180,6 +180,12 @@ namespace A {
             }
         }
 
+        // Readable names of the same point (DisplayPoint).
+        public static EJ Empty => J;
+        public bool IsEmpty => this.I;
+        public static EJ Subtract(EJ point, EJ offset) => point - offset;
+        public static Size ToSize(EJ point) => point;
+
         // Conversions as the skins call them: D hands a point on as a size or point value (EJ
         // converts to both), H is the offset from one point to another.
         public static EJ D(EJ point) {

@@ -121,5 +121,14 @@ namespace A
 
         /// <summary>A message parameter as an int.</summary>
         public static int p(IntPtr value) => unchecked((int)value.ToInt64());
+
+        // Readable names of the same helpers (JJCommon).
+        public static DJ GetWindowBounds(IntPtr hWnd) => Y(hWnd);
+        public static DJ CreateRectangle(CD.WB rect) => M(rect);
+        public static EJ BuildPoint(IntPtr lParam) => H(lParam);
+        public static int LowWord(IntPtr value) => K(value);
+        public static int HighWord(IntPtr value) => L(value);
+        public static IntPtr MakeInteger(int low, int high) => I(low, high);
+        public static int ToInt32(IntPtr value) => p(value);
     }
 }

@@ -16,5 +16,17 @@ namespace A
         public int C;
         public int D;
         public int E;
+
+        // Readable names of the same fields (ScrollInfo).
+        public uint Mask => this.B;
+        public int Minimum => this.ml;
+        public int Maximum => this.mm;
+        public int Page => this.C;
+        public int Position => this.D;
+        public int TrackPosition
+        {
+            get => this.E;
+            set => this.E = value;
+        }
     }
 }

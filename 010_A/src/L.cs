@@ -10,6 +10,9 @@ namespace A
     /// Base of the skins of managed controls. A skin subclasses its control's window once it is
     /// given its skin object (GJ) and the window exists, and again each time the window is
     /// recreated; every message then goes through QJ, and PL hands one on to the control.
+    /// The readable name (ControlProcessor) is the same base: ProcessMessage comes before QJ,
+    /// VisualProperties is GJ, DisposeVariables is RJ, OnStyleChanged is FJ, and
+    /// OnAfterSkinChanged and OnBeforeSkinChanged follow UJ and VJ.
     /// </summary>
     internal abstract class L : NativeWindow, K
     {
@@ -62,11 +65,22 @@ namespace A
         /// <summary>The skin changed: everything is drawn again.</summary>
         public virtual void FJ()
         {
+            this.OnStyleChanged();
+        }
+
+        public virtual void OnStyleChanged()
+        {
             this.UL();
         }
 
         /// <summary>The skin object; setting it starts the skinning when the window exists.</summary>
         public virtual object GJ
+        {
+            get => this.VisualProperties;
+            set => this.VisualProperties = value;
+        }
+
+        public virtual object VisualProperties
         {
             get => this.skin;
             set
@@ -145,6 +159,12 @@ namespace A
             this.PL(ref m);
         }
 
+        /// <summary>Every message of the window, before QJ.</summary>
+        protected virtual void ProcessMessage(ref Message m)
+        {
+            this.QJ(ref m);
+        }
+
         /// <summary>Hands a message on to the control's own window procedure.</summary>
         protected void PL(ref Message m)
         {
@@ -152,6 +172,11 @@ namespace A
         }
 
         protected virtual void RJ(bool disposing)
+        {
+            this.DisposeVariables(disposing);
+        }
+
+        protected virtual void DisposeVariables(bool disposing)
         {
             if (disposing && !this.disposed)
             {
@@ -173,12 +198,35 @@ namespace A
         /// <summary>The window has been subclassed.</summary>
         protected virtual void UJ(IntPtr handle)
         {
+            this.OnAfterSkinChanged(handle);
         }
 
         /// <summary>The window is being given back.</summary>
         protected virtual void VJ(IntPtr handle)
         {
+            this.OnBeforeSkinChanged(handle);
         }
+
+        protected virtual void OnAfterSkinChanged(IntPtr handle)
+        {
+        }
+
+        protected virtual void OnBeforeSkinChanged(IntPtr handle)
+        {
+        }
+
+        // Readable names of the same members.
+        public bool IsDisposed => this.KJ;
+        public bool IsSkinned => this.HJ;
+        public bool MustPaintPalette => this.FM;
+        public OverlayInvalidator PaintListener => this.CM;
+        protected bool ownerDraw => this.MJ;
+        protected void PaintPalette(ref Message m) => this.PL(ref m);
+        protected void RegenerateNonClientArea() => this.SL();
+        protected void Repaint() => this.YJ();
+        protected void TrackMouseEvent(uint flags) => this.VL(flags);
+        protected void DrawContainerBackground(QJ canvas, Control parent, DJ bounds, DJ clip) => this.ZL(canvas, parent, bounds, clip);
+        protected void OnDrawBackgroundImage(QJ canvas, DJ bounds, DJ clip, EJ origin) => this.AM(canvas, bounds, clip, origin);
 
         /// <summary>Recomputes the frame (SetWindowPos with SWP_FRAMECHANGED).</summary>
         protected void SL()
@@ -310,11 +358,11 @@ namespace A
             if (m.Msg == WM_NCDESTROY)
             {
                 this.TJ();
-                this.QJ(ref m);
+                this.ProcessMessage(ref m);
                 this.P?.Invoke(this, EventArgs.Empty);
                 return;
             }
-            this.QJ(ref m);
+            this.ProcessMessage(ref m);
         }
 
         private void Attach()

@@ -133,6 +133,9 @@ namespace A
             return flags;
         }
 
+        /// <summary>Readable name (DrawTextFormat) of K.</summary>
+        public static uint FromAlignment(ContentAlignment alignment) => K(alignment);
+
         private static void Ring(IntPtr hdc, DJ area, SI topLeft, SI bottomRight, int flags)
         {
             IntPtr old = CD.M(hdc, topLeft.G);

@@ -142,5 +142,8 @@ namespace A {
         // Short names (L.CM): the skins tell the designer's overlays which area they repainted.
         public void G(DJ bounds) => this.InvalidateOverlays(bounds);
         public void G(DJ outer, DJ inner) => this.InvalidateOverlays(outer, inner);
+
+        // Readable name (ControlProcessor.PaintListener).
+        public void Notify(DJ bounds) => this.InvalidateOverlays(bounds);
     }
 }

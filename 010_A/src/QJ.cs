@@ -293,6 +293,13 @@ namespace A
             this.NineCells(image, bounds, source, margins, borderOnly, true, -1, transparent, true);
         }
 
+        // Readable names of the same canvas (MemoryDisplayObject).
+        public IntPtr Hdc => this.JC;
+        public void AttachClippingArea(DJ clip) => this.BB(clip);
+        public void CopyTo(IntPtr hdc, DJ bounds) => this.XB(hdc, bounds);
+        public void FillRectangle(DJ bounds, TI color) => this.NB(bounds, color);
+        public void FillRectangle(DJ bounds, GJ brush) => this.NB(bounds, brush);
+
         public void Dispose()
         {
             if (this.memoryDc != IntPtr.Zero)

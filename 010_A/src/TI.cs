@@ -100,5 +100,31 @@ namespace A
 		/// </summary>
 		public bool FB { get { return this.oKnownColor != 0 && (this.oKnownColor < TI.C || this.oKnownColor > 167); } }	// system colors.
 		public System.Drawing.KnownColor GB { get { return (System.Drawing.KnownColor) this.oKnownColor; } }
+		// Readable names of the same colour (VisualState).
+		public bool IsAlpha => this.Y;
+		public bool IsSystem => this.FB;
+		public System.Drawing.KnownColor SysColor => this.GB;
+		public int Win32Color => this.Z;
+		public System.Drawing.Color ToColor() => this.V();
+		/// <summary>
+		/// A solid brush of this colour, made once per colour and kept for the life of the process.
+		/// </summary>
+		public System.IntPtr BrushHandle
+		{
+			get
+			{
+				lock (Brushes)
+				{
+					GJ brush;
+					if (!Brushes.TryGetValue(this.colorRef, out brush))
+					{
+						brush = new GJ(this);
+						Brushes[this.colorRef] = brush;
+					}
+					return brush.H;
+				}
+			}
+		}
+		private static readonly System.Collections.Generic.Dictionary<int, GJ> Brushes = new System.Collections.Generic.Dictionary<int, GJ>();
 	}
 }

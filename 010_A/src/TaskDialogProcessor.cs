@@ -16,6 +16,12 @@ namespace A {
 		public TaskDialogProcessor(IntPtr Parent) : base(Parent) {
 		}
 
+		/// <summary>
+		/// Creates a new instance for a dialog being created; its window style is not needed.
+		/// </summary>
+		public TaskDialogProcessor(IntPtr Parent, XG args) : this(Parent) {
+		}
+
 		#region Message Handlers
 		protected override void ProcessMessage(ref NativeMessage msg) {
 			switch (msg.Msg) {

@@ -7,6 +7,9 @@ namespace A
     /// Base of the skins of native windows (windows without a managed control), known by their
     /// handle. The window is subclassed once the skin is given its skin object (GJ); every
     /// message then goes through QJ as an N, and PL hands one on to the window's own procedure.
+    /// The readable names (WindowProcessor, NativeControl) are the same base: ProcessMessage
+    /// comes before QJ, VisualProperties is GJ, DisposeVariables is RJ, OnAfterSkinChanged and
+    /// OnBeforeSkinChanged follow UJ and VJ.
     /// </summary>
     internal abstract class a : NativeWindow, K
     {
@@ -26,6 +29,17 @@ namespace A
             public IntPtr C;
             public IntPtr D;
             public int ac;
+
+            // Readable names of the same message (NativeMessage).
+            public IntPtr HWnd => this.A;
+            public int Msg => this.ac;
+            public IntPtr WParam => this.C;
+            public IntPtr LParam => this.B;
+            public IntPtr Result
+            {
+                get => this.D;
+                set => this.D = value;
+            }
         }
 
         /// <summary>What the mouse has captured (used as flags).</summary>
@@ -49,7 +63,7 @@ namespace A
             this.enabled = value;
             if (value)
             {
-                this.Attach();
+                this.Start();
             }
             else
             {
@@ -60,9 +74,9 @@ namespace A
         /// <summary>Gives the window back to its own procedure.</summary>
         public virtual void EJ()
         {
-            if (this.Handle != IntPtr.Zero)
+            if (base.Handle != IntPtr.Zero)
             {
-                IntPtr handle = this.Handle;
+                IntPtr handle = base.Handle;
                 this.VJ(handle);
                 this.ReleaseHandle();
             }
@@ -77,13 +91,19 @@ namespace A
         /// <summary>The skin object; setting it starts the skinning.</summary>
         public virtual object GJ
         {
+            get => this.VisualProperties;
+            set => this.VisualProperties = value;
+        }
+
+        public virtual object VisualProperties
+        {
             get => this.skin;
             set
             {
                 this.skin = value;
-                if (this.Handle == IntPtr.Zero)
+                if (base.Handle == IntPtr.Zero)
                 {
-                    this.Attach();
+                    this.Start();
                 }
                 else
                 {
@@ -109,7 +129,7 @@ namespace A
         }
 
         /// <summary>The window is subclassed.</summary>
-        public bool NJ => this.Handle != IntPtr.Zero;
+        public bool NJ => base.Handle != IntPtr.Zero;
 
         /// <summary>The window's handle (also before it is subclassed).</summary>
         public IntPtr OJ => this.window;
@@ -128,6 +148,12 @@ namespace A
             this.PL(ref message);
         }
 
+        /// <summary>Every message of the window, before QJ.</summary>
+        protected virtual void ProcessMessage(ref N message)
+        {
+            this.QJ(ref message);
+        }
+
         /// <summary>Hands a message on to the window's own procedure.</summary>
         protected void PL(ref N message)
         {
@@ -137,6 +163,11 @@ namespace A
         }
 
         protected virtual void RJ(bool disposing)
+        {
+            this.DisposeVariables(disposing);
+        }
+
+        protected virtual void DisposeVariables(bool disposing)
         {
             if (disposing && !this.disposed)
             {
@@ -149,11 +180,50 @@ namespace A
         /// <summary>The window has been subclassed.</summary>
         protected virtual void UJ(IntPtr handle)
         {
+            this.OnAfterSkinChanged(handle);
         }
 
         /// <summary>The window is being given back.</summary>
         protected virtual void VJ(IntPtr handle)
         {
+            this.OnBeforeSkinChanged(handle);
+        }
+
+        protected virtual void OnAfterSkinChanged(IntPtr handle)
+        {
+        }
+
+        protected virtual void OnBeforeSkinChanged(IntPtr handle)
+        {
+        }
+
+        /// <summary>The window's handle, also before it is subclassed.</summary>
+        public new IntPtr Handle => this.window;
+
+        public bool IsAttached => this.NJ;
+
+        public bool IsDisposed => this.KJ;
+
+        /// <summary>Subclasses the window, unless it is already.</summary>
+        internal virtual void Attach()
+        {
+            if (!this.IsAttached)
+            {
+                this.Subclass(this.window);
+            }
+        }
+
+        /// <summary>Subclasses a window: from now on its messages come here.</summary>
+        protected void Subclass(IntPtr handle)
+        {
+            this.AssignHandle(handle);
+            this.UJ(handle);
+        }
+
+        /// <summary>Has the window compute and draw its frame again (SetWindowPos with SWP_FRAMECHANGED).</summary>
+        protected void RegenerateNonClientArea()
+        {
+            CD.B(this.window, IntPtr.Zero, 0, 0, 0, 0, 0x37u);
         }
 
         /// <summary>Redraws the window, its frame and its children now.</summary>
@@ -224,7 +294,7 @@ namespace A
             message.C = m.WParam;
             message.D = m.Result;
             message.ac = m.Msg;
-            this.QJ(ref message);
+            this.ProcessMessage(ref message);
             m.Result = message.D;
             if (m.Msg == WM_NCDESTROY)
             {
@@ -232,12 +302,11 @@ namespace A
             }
         }
 
-        private void Attach()
+        private void Start()
         {
-            if (this.enabled && this.skin != null && !this.disposed && this.Handle == IntPtr.Zero && this.window != IntPtr.Zero)
+            if (this.enabled && this.skin != null && !this.disposed && this.window != IntPtr.Zero)
             {
-                this.AssignHandle(this.window);
-                this.UJ(this.window);
+                this.Attach();
             }
         }
     }
