@@ -9,6 +9,8 @@ namespace A
     /// coordinates; the window's client area is fitted to it (WM_NCCALCSIZE), hit tests come
     /// from it (WM_NCHITTEST) and the frame is painted from it (WM_NCPAINT and WM_PRINT). The
     /// bars keep working through the window's own procedure; the skin follows their state.
+    /// The readable name (ScrollBarControl) is the same base: OnCalcs follows UK, OnPaint SK and
+    /// OnScrollBarChanged EL.
     /// </summary>
     internal abstract class DD : a
     {
@@ -35,6 +37,9 @@ namespace A
 
         /// <summary>True while the skin itself brings the bars up to date.</summary>
         protected bool XO => this.updating;
+
+        /// <summary>Readable name of XO.</summary>
+        protected bool SuppressScrollStyle => this.XO;
 
         /// <summary>The frame is painted again whenever a bar changes.</summary>
         protected virtual bool GL => true;
@@ -69,8 +74,14 @@ namespace A
             }
         }
 
-        /// <summary>A bar's state changed: the default shows it as the window style says.</summary>
+        /// <summary>A bar's state changed.</summary>
         protected virtual void EL(MH scrollBar)
+        {
+            this.OnScrollBarChanged(scrollBar);
+        }
+
+        /// <summary>A bar's state changed: the default shows it as the window style says.</summary>
+        protected virtual void OnScrollBarChanged(MH scrollBar)
         {
             int style = global::A.J.D(this.OJ, -16);
             scrollBar.HE = (style & (scrollBar.SD == SG.B ? 0x00200000 : 0x00100000)) != 0;
@@ -85,10 +96,22 @@ namespace A
                 metrics.MD = skin.GC;
                 metrics.ND = skin.HC;
             }
+            this.OnCalcs(new CalcsState(metrics));
+        }
+
+        /// <summary>The frame is being measured: a skin may choose its border.</summary>
+        protected virtual void OnCalcs(CalcsState state)
+        {
         }
 
         /// <summary>Draws the bars and the corner between them into a canvas the size of the window.</summary>
         protected virtual void SK(QJ canvas, DJ bounds, IntPtr region)
+        {
+            this.OnPaint(canvas, bounds, region);
+        }
+
+        /// <summary>Draws the bars and the corner between them.</summary>
+        protected virtual void OnPaint(QJ canvas, DJ bounds, IntPtr region)
         {
             F skin = this.GJ as F;
             if (skin == null)

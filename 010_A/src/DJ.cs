@@ -595,6 +595,15 @@ namespace A {
         public bool IsValid => this.J;
         public bool IsEmpty => this.I;
         public EJ Location => this.NB;
+
+        // Readable names of the same rectangle (Rect).
+        public bool HasSize => this.J;
+        public int Left => this.IB;
+        public int Top => this.KB;
+        public int Right => this.LB;
+        public int Bottom => this.MB;
+        public static Rectangle Convert(DJ rect) => rect;
+        public static DJ Convert(Rectangle rect) => rect;
         public static DJ Empty => K;
         public void Deflate(int amount) => this.Q(amount);
         public void Deflate(int left, int top, int right, int bottom) => this.Q(left, top, right, bottom);

@@ -185,6 +185,7 @@ namespace A {
         public bool IsEmpty => this.I;
         public static EJ Subtract(EJ point, EJ offset) => point - offset;
         public static Size ToSize(EJ point) => point;
+        public static EJ FromPoint(Point point) => point;
 
         // Conversions as the skins call them: D hands a point on as a size or point value (EJ
         // converts to both), H is the offset from one point to another.

@@ -130,5 +130,11 @@ namespace A
         public static int HighWord(IntPtr value) => L(value);
         public static IntPtr MakeInteger(int low, int high) => I(low, high);
         public static int ToInt32(IntPtr value) => p(value);
+
+        // Readable names of the same helpers (WindowHelper).
+        public static DJ ToRect(Native.RECT rect) => new DJ(rect.left, rect.top, rect.right, rect.bottom);
+        public static int GetWindowLong(IntPtr hWnd, int index) => D(hWnd, index);
+        public static void SetWindowLong(IntPtr hWnd, int index, int value) => G(hWnd, index, value);
+        public static DJ GetClientRect(IntPtr hWnd) => W(hWnd);
     }
 }

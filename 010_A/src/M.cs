@@ -4,15 +4,15 @@ using System.Windows.Forms;
 namespace A
 {
     /// <summary>
-    /// Skin of a ToolBar: the bar's background is filled with the skin's tool bar colour; the
-    /// buttons are drawn by the tool bar itself.
+    /// Skin of a ToolBar: the bar's background is the skin's tool bar background; the buttons
+    /// are drawn by the tool bar itself.
     /// </summary>
     internal sealed class M : L
     {
         private const int WM_ERASEBKGND = 0x14;
 
         private ToolBar toolBar;
-        private FF skin;
+        private OD skin;
 
         public M(ToolBar toolBar) : base(toolBar)
         {
@@ -25,7 +25,7 @@ namespace A
             {
                 DJ bounds = global::A.J.W(m.HWnd);
                 QJ canvas = this.skin.IB(bounds.SB);
-                canvas.NB(bounds, this.skin.YB);
+                this.skin.KC(canvas, bounds, ML.A);
                 canvas.XB(m.WParam, bounds);
                 m.Result = new IntPtr(1);
                 return;
@@ -38,7 +38,7 @@ namespace A
             get => this.skin;
             set
             {
-                this.skin = (FF)value;
+                this.skin = (OD)value;
                 base.GJ = value;
             }
         }

@@ -300,6 +300,13 @@ namespace A
         public void FillRectangle(DJ bounds, TI color) => this.NB(bounds, color);
         public void FillRectangle(DJ bounds, GJ brush) => this.NB(bounds, brush);
 
+        // Readable names of the same canvas (DeviceContext).
+        public IntPtr Handle => this.JC;
+        public void Begin(IntPtr hdc) => this.Y(hdc);
+        public void End(IntPtr hdc) => this.Z(hdc);
+        public void FillRect(DJ bounds, GJ brush) => this.NB(bounds, brush);
+        public void DrawBorder(DJ bounds, ColorIndex color) => this.JB(bounds, TI.W((CH)color));
+
         public void Dispose()
         {
             if (this.memoryDc != IntPtr.Zero)

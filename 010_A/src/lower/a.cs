@@ -8,8 +8,9 @@ namespace A
     /// handle. The window is subclassed once the skin is given its skin object (GJ); every
     /// message then goes through QJ as an N, and PL hands one on to the window's own procedure.
     /// The readable names (WindowProcessor, NativeControl) are the same base: ProcessMessage
-    /// comes before QJ, VisualProperties is GJ, DisposeVariables is RJ, OnAfterSkinChanged and
-    /// OnBeforeSkinChanged follow UJ and VJ.
+    /// comes before QJ and DefaultWndProc after it, VisualProperties and NcStyle are GJ,
+    /// DisposeVariables and OnPreFreeLibrary are RJ, OnAfterSkinChanged and OnAttachedToNC
+    /// follow UJ, OnBeforeSkinChanged follows VJ.
     /// </summary>
     internal abstract class a : NativeWindow, K
     {
@@ -97,6 +98,12 @@ namespace A
 
         public virtual object VisualProperties
         {
+            get => this.NcStyle;
+            set => this.NcStyle = value;
+        }
+
+        public virtual object NcStyle
+        {
             get => this.skin;
             set
             {
@@ -145,7 +152,17 @@ namespace A
         /// <summary>Every message of the window; the default hands it on.</summary>
         protected virtual void QJ(ref N message)
         {
+            TelsaNex.Win.Message m = message;
+            this.DefaultWndProc(ref m);
+            message = m;
+        }
+
+        /// <summary>Every message that QJ hands on; the default hands it on to the window.</summary>
+        protected virtual void DefaultWndProc(ref TelsaNex.Win.Message m)
+        {
+            N message = m;
             this.PL(ref message);
+            m = message;
         }
 
         /// <summary>Every message of the window, before QJ.</summary>
@@ -169,6 +186,11 @@ namespace A
 
         protected virtual void DisposeVariables(bool disposing)
         {
+            this.OnPreFreeLibrary(disposing);
+        }
+
+        protected virtual void OnPreFreeLibrary(bool disposing)
+        {
             if (disposing && !this.disposed)
             {
                 this.EJ();
@@ -191,7 +213,17 @@ namespace A
 
         protected virtual void OnAfterSkinChanged(IntPtr handle)
         {
+            this.OnAttachedToNC(handle);
         }
+
+        protected virtual void OnAttachedToNC(IntPtr handle)
+        {
+        }
+
+        public bool IsList => this.KJ;
+
+        /// <summary>Draws the window, its frame and its children again.</summary>
+        protected void UpdateFrame() => this.RM();
 
         protected virtual void OnBeforeSkinChanged(IntPtr handle)
         {
