@@ -1,0 +1,30 @@
+using System;
+using System.ComponentModel;
+using A;
+using Xunit;
+
+namespace SkinTests
+{
+    /// <summary>
+    /// The licence check (X.A): it stays in force and refuses every key.
+    /// </summary>
+    public class LicenceTests
+    {
+        [Theory]
+        [InlineData(null)]
+        [InlineData("")]
+        public void AMissingKeyIsAnError(string key)
+        {
+            Assert.Throws<LicenseException>(() => X.A(typeof(X), null, false, key, 0));
+        }
+
+        [Fact]
+        public void AnyKeyIsRefusedWithTheFallbackLicence()
+        {
+            License license = X.A(typeof(X), null, false, "VGhpcyBpcyBub3QgYSBrZXk=", 0);
+            Assert.IsNotType<AquaSkin.Licensing.ProductLicense>(license);
+            Assert.Equal(string.Empty, license.LicenseKey);
+            Assert.False(QF.A(license, typeof(X)));
+        }
+    }
+}
