@@ -1,4 +1,5 @@
 using System;
+using System.Runtime.InteropServices;
 
 namespace A
 {
@@ -10,7 +11,26 @@ namespace A
     {
         private int style;
         private int exStyle;
+        private IntPtr owner;
         private bool fromWindow;
+
+        /// <summary>CREATESTRUCT, as WM_CREATE carries it.</summary>
+        [StructLayout(LayoutKind.Sequential)]
+        private struct CreateStruct
+        {
+            public IntPtr CreateParams;
+            public IntPtr Instance;
+            public IntPtr Menu;
+            public IntPtr Parent;
+            public int Height;
+            public int Width;
+            public int Y;
+            public int X;
+            public int Style;
+            public IntPtr Name;
+            public IntPtr ClassName;
+            public int ExStyle;
+        }
 
         private XG() { }
 
@@ -21,17 +41,23 @@ namespace A
         {
             this.style = J.D(hWnd, -16);
             this.exStyle = J.D(hWnd, -20);
+            this.owner = CD.F(hWnd, 4u);
             this.fromWindow = true;
         }
 
         /// <summary>
-        /// Style words as the window hook reports them for a window being created: the style in
-        /// wParam and the extended style in lParam.
+        /// The style of a window being created, from the WM_CREATE parameters the window hook
+        /// reports: lParam points at the window's CREATESTRUCT.
         /// </summary>
         public XG(IntPtr wParam, IntPtr lParam)
         {
-            this.style = (int)wParam.ToInt64();
-            this.exStyle = (int)lParam.ToInt64();
+            if (lParam != IntPtr.Zero)
+            {
+                CreateStruct create = (CreateStruct)Marshal.PtrToStructure(lParam, typeof(CreateStruct));
+                this.style = create.Style;
+                this.exStyle = create.ExStyle;
+                this.owner = create.Parent;
+            }
             this.fromWindow = true;
         }
 
@@ -63,8 +89,8 @@ namespace A
         public bool T => (style & 0x00080000) != 0;
         /// <summary>WS_THICKFRAME.</summary>
         public bool Z => (style & 0x00040000) != 0;
-        /// <summary>WS_POPUP.</summary>
-        public bool BB => (style & unchecked((int)0x80000000)) != 0;
+        /// <summary>The window has an owner (or, for a child, a parent).</summary>
+        public bool BB => owner != IntPtr.Zero;
         /// <summary>WS_EX_CONTEXTHELP.</summary>
         public bool EB => (exStyle & 0x00000400) != 0;
         /// <summary>WS_EX_CLIENTEDGE.</summary>
