@@ -302,6 +302,14 @@ partial class Session
                     }
                     return t == 0xE7 || t == 0xEF ? Encoding.Unicode.GetString(b) : Encoding.Latin1.GetString(b);
                 }
+            case 0x23: case 0x63: // text, ntext: Mono's SqlClient sends a statement over 4000 characters as ntext
+                {
+                    r.ReadInt32(); r.ReadBytes(5);
+                    int len = r.ReadInt32();
+                    if (len == -1) return DBNull.Value;
+                    byte[] b = r.ReadBytes(len);
+                    return t == 0x63 ? Encoding.Unicode.GetString(b) : Encoding.Latin1.GetString(b);
+                }
             default:
                 throw new NotSupportedException("The stand-in takes no parameter of TDS type 0x" + t.ToString("x2"));
         }
