@@ -35,6 +35,9 @@ Public Module Db
                 For Each line In {1, 2, 3, 4, 5, 6, 7, 11, 12, 13, 14}
                     Execute(cn, "INSERT INTO STP_FUNCTION (FILE_NAME, LINE_NO, NOTE1) VALUES ('SALES', @p0, @p1)", line, "TERM " & line)
                 Next
+                For Each line In {1, 2, 3}
+                    Execute(cn, "INSERT INTO STP_FUNCTION (FILE_NAME, LINE_NO, NOTE1) VALUES ('SL_CHALLAN', @p0, @p1)", line, "CHALLAN TERM " & line)
+                Next
             End If
         End Using
         EltaNex.EltaNex.ccc_co_path = coPath
