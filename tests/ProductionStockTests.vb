@@ -29,13 +29,14 @@ Public Class ProductionStockTests
     Private Const ChallanCols = "col_item_cd col_rem1 col_rem2 col_rem3 col_rem4 col_rem5 col_fold col_cut col_pcs col_qty col_qty1 col_kgs " &
         "col_rate col_amt col_unit_cd col_adls_p1 col_adls_a1 col_adls_p2 col_adls_a2 col_vat_p1 col_vat_a1 col_vat_p2 col_vat_a2 col_rem6 " &
         "Col_entno Col_ent_srno Col_stk_cp"
-    Private Const MillCols = "col_srno col_qty Col_Pu_Kgs col_nosr col_puentno col_recqty col_shortqty col_recentno col_recSralNo " &
+    ' The mill issue reads the piece serial as col_nosr and as col_Nosr: one column where the grid ignores case, two under Mono.
+    Private Const MillCols = "col_srno col_qty Col_Pu_Kgs col_nosr col_Nosr col_puentno col_recqty col_shortqty col_recentno col_recSralNo " &
         "col_RecNcBillNo col_itremark col_RecNoSr col_pu_item_srno col_jobno Col_RecKgs col_cp"
     Private Const MultiCols = "col_dtl_qty col_dtl_pu_nosr col_dtl_pu_entno col_dtl_pu_srno col_pu_kgs col_dtl_pu_item_srno col_jobno col_dtl_cp"
     Private Const MultiIssCols = "col_iss_pcs col_iss_qty col_iss_kgs col_pu_rate col_entno"
 
-    ''' <summary>A screen's grid: the columns named, one line per "column=value;..." (other cells "0"), and the
-    ''' empty new line a screen keeps at the end.</summary>
+    ''' <summary>A screen's grid: the columns named, one line per "column=value;..." (other cells "0", True and False
+    ''' ticks as a check box holds them), and the empty new line a screen keeps at the end.</summary>
     Private Shared Function Grid(columns$, ParamArray lines$()) As Js1_DataGridView
         Dim g As New Js1_DataGridView()
         For Each c In columns.Split(" "c)
@@ -47,7 +48,8 @@ Public Class ProductionStockTests
                 cell.Value = "0"
             Next
             For Each pair In line.Split(";"c)
-                r.Cells(pair.Split("="c)(0)).Value = pair.Split("="c)(1)
+                Dim v = pair.Split("="c)(1), tick As Boolean
+                g(pair.Split("="c)(0), r.Index).Value = If(Boolean.TryParse(v, tick), CObj(tick), v)
             Next
         Next
         Return g
@@ -225,6 +227,126 @@ Public Class ProductionStockTests
         Assert.Equal(1, b.DataDelete_ROLL(n))
         Assert.Null(b.GetDataObj("I_JOB_REC", "ENT_NO = " & n))
         Assert.Equal("", Rows("I_JOB_IT", "SR_NO", "ENT_NO = @p1", n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    Private Shared Function Challan() As Obj_I_Sl_Challan
+        Return New Obj_I_Sl_Challan With {.T_TR_CODE = 11001, .T_NCCHLN_NO = "SC1", .T_CHLN_DATE = "15/04/2024", .T_BILL_DATE = "15/04/2024",
+            .T_ORD_DATE = "10/04/2024", .T_LR_DATE = "16/04/2024", .T_DUE_DATE = "15/05/2024", .T_AC_CODE = 11002, .T_TO_PCS = 3, .T_TO_QTY = 120,
+            .T_TO_QTY1 = 118.5D, .T_SGC = "G", .T_STATUS = "P"}
+    End Function
+
+    <Fact>
+    Public Sub SalesChallanSavesLinesReadsBackEditsAndDeletes()
+        Dim b As New BLogic_I_Sl_Challan(), n = NextNo("I_SL_CHALLAN")
+        Assert.Equal(1, b.SaveData_ROLL(Challan(), Grid(ChallanCols, "col_item_cd=11010;col_pcs=2;col_qty=80;col_rem1=RED;Col_stk_cp=P",
+                                                                   "col_item_cd=11011;col_pcs=1;col_qty=40;col_rem1=BLUE;Col_stk_cp=P"), Nothing, 1))
+        Dim got = b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n)
+        Assert.Equal(New Object() {n, "SC1", 118.5D, 11002}, {got.T_ENT_NO, got.T_NCCHLN_NO, got.T_TO_QTY1, got.T_AC_CODE})
+        Assert.Equal("1,SL,11010,RED,SC1,P;2,SL,11011,BLUE,SC1,P", Rows("I_SL_CH_IT", "SR_NO, TR_TYPE, ITEM_CODE, IT_DISC1, NCCHLN_NO, STOCK_CP", "ENT_NO = @p1 ORDER BY SR_NO", n))
+        got.T_REMARK_1 = "EDITED"
+        Assert.Equal(1, b.SaveData_ROLL(got, Grid(ChallanCols, "col_item_cd=11012;col_qty=80;Col_stk_cp=P"), Nothing, 2))
+        Assert.Equal("EDITED", b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n).T_REMARK_1)
+        Assert.Equal("1,11012", Rows("I_SL_CH_IT", "SR_NO, ITEM_CODE", "ENT_NO = @p1", n))
+        Assert.Equal(1, b.DataDelete_ROLL(n))
+        Assert.Null(b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n))
+        Assert.Equal("", Rows("I_SL_CH_IT", "SR_NO", "ENT_NO = @p1", n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    ''' <summary>The roll quantities the challan screen stages for the save, in a table of its own.</summary>
+    Private Shared Sub StageRolls(ParamArray rolls As String())
+        Db.Execute("DROP TABLE IF EXISTS T11_SL_DETAIL")
+        Db.Execute("CREATE TABLE T11_SL_DETAIL (CO_PATH varchar(100), SR_NO int, NO_SR int, REMARK_1 varchar(250), ITEM_CODE int, IT_CUT numeric(18,2), " &
+                   "IT_DT_NETQTY numeric(18,3), IT_DT_PCS numeric(18,2), QTY numeric(18,3), CTN_NO varchar(50), DESIGN_NO varchar(50), QUALITY varchar(50), " &
+                   "YARD numeric(18,2), NET_WGT numeric(18,3), GRS_WGT numeric(18,3))")
+        For Each r In rolls
+            Dim v = r.Split(","c)
+            Db.Execute("INSERT INTO T11_SL_DETAIL (CO_PATH, SR_NO, NO_SR, ITEM_CODE, QTY, DESIGN_NO) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", Co, v(0), v(1), v(2), v(3), v(4))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SalesChallanWithRollsSavesReadsBackEditsAndDeletes()
+        Dim b As New BLogic_I_Sl_Challan_Text(), n = NextNo("I_SL_CHALLAN")
+        StageRolls("1,1,11010,40,D1", "1,2,11010,40,D1", "2,1,11011,40,D2")
+        Assert.Equal(1, b.SaveData_ROLL(Challan(), Grid(ChallanCols, "col_item_cd=11010;col_pcs=2;col_qty=80;Col_stk_cp=P",
+                                                                   "col_item_cd=11011;col_pcs=1;col_qty=40;Col_stk_cp=P"), Nothing, 1, "T11_SL_DETAIL"))
+        Dim got = b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n)
+        Assert.Equal(New Object() {n, "SC1", 120D}, {got.T_ENT_NO, got.T_NCCHLN_NO, got.T_TO_QTY})
+        Assert.Equal("1,11010,80.000;2,11011,40.000", Rows("I_SL_CH_IT", "SR_NO, ITEM_CODE, IT_QTY", "ENT_NO = @p1 ORDER BY SR_NO", n))
+        Assert.Equal("1,1,40.000,D1;1,2,40.000,D1;2,1,40.000,D2", Rows("I_SLCH_DT", "SR_NO, NO_SR, QTY, DESIGN_NO", "ENT_NO = @p1 ORDER BY SR_NO, NO_SR", n))
+        got.T_TO_QTY = 40
+        StageRolls("1,1,11011,40,D2")
+        Assert.Equal(1, b.SaveData_ROLL(got, Grid(ChallanCols, "col_item_cd=11011;col_pcs=1;col_qty=40;Col_stk_cp=P"), Nothing, 2, "T11_SL_DETAIL"))
+        Assert.Equal(40D, b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n).T_TO_QTY)
+        Assert.Equal("1,11011", Rows("I_SL_CH_IT", "SR_NO, ITEM_CODE", "ENT_NO = @p1", n))
+        Assert.Equal("1,1,D2", Rows("I_SLCH_DT", "SR_NO, NO_SR, DESIGN_NO", "ENT_NO = @p1", n))
+        Assert.Equal(1, b.DataDelete_ROLL(n))
+        Assert.Null(b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n))
+        Assert.Equal("", Rows("I_SL_CH_IT", "SR_NO", "ENT_NO = @p1", n) & Rows("I_SLCH_DT", "SR_NO", "ENT_NO = @p1", n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    ''' <summary>Purchase 11001 (or the one given) with three pieces of item line 1, none taken yet.</summary>
+    Private Shared Sub Purchase(Optional entNo As Integer = 11001)
+        Db.Execute("DELETE FROM T_PU_DT WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, entNo)
+        Db.Execute("DELETE FROM T_PURCHASE WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, entNo)
+        Db.Execute("INSERT INTO T_PURCHASE (CO_PATH, ENT_NO, STATUS) VALUES (@p0, @p1, 'C')", Co, entNo)
+        For Each piece In {1, 2, 3}
+            Db.Execute("INSERT INTO T_PU_DT (CO_PATH, ENT_NO, SR_NO, NO_SR, CP, QTY) VALUES (@p0, @p1, 1, @p2, '0', 40)", Co, entNo, piece)
+        Next
+    End Sub
+
+    Private Shared Function MillIssue() As Obj_I_Tran_Inv_Proc_Issue
+        Return New Obj_I_Tran_Inv_Proc_Issue With {.T_CHLN_NO = 5, .T_CHLN_DATE = "15/04/2024", .T_AC_CODE = 11002, .T_ITEM_CODE = 11010,
+            .T_ISS_PCS = 2, .T_ISS_QTY = 75, .T_ISS_KGS = 7.5D, .T_PU_ENTNO = 11001, .T_PENDING = "P"}
+    End Function
+
+    <Fact>
+    Public Sub MillIssueTakesPurchasePiecesAndDeleteSetsThePurchaseBackToPending()
+        Dim b As New BLogic_I_Tran_Inv_Proc_Issue(), n = NextNo("I_MILL_CH")
+        Purchase()
+        Dim pieces = Grid(MillCols, "col_srno=1;col_qty=40;col_nosr=1;col_Nosr=1;col_puentno=11001;col_pu_item_srno=1;col_cp=True",
+                                    "col_srno=2;col_qty=35;col_nosr=2;col_Nosr=2;col_puentno=11001;col_pu_item_srno=1;col_cp=True;col_recqty=35")
+        Assert.Equal(1, b.SaveDataObj(MillIssue(), Grid(MultiIssCols), pieces, 1, 11001))
+        Dim got = b.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n)
+        Assert.Equal(New Object() {5, 75D, 11001, "P"}, {got.T_CHLN_NO, got.T_ISS_QTY, got.T_PU_ENTNO, got.T_PENDING})
+        Assert.Equal("1,1,40.000,P;2,2,35.000,C", Rows("I_MILL_DT", "SR_NO, PU_NO_SR, IT_QTY, CP", "ENT_NO = @p1 ORDER BY SR_NO", n))
+        Assert.Equal("1,1;2,1;3,0", Rows("T_PU_DT", "NO_SR, CP", "ENT_NO = 11001 ORDER BY NO_SR"))
+        got.T_REMARK_1 = "EDITED"
+        Assert.Equal(1, b.SaveDataObj(got, Grid(MultiIssCols), Grid(MillCols, "col_srno=1;col_qty=40;col_nosr=1;col_Nosr=1;col_puentno=11001;col_pu_item_srno=1;col_cp=True"), 2, 11001))
+        Assert.Equal("EDITED", b.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n).T_REMARK_1)
+        Assert.Equal("1,1", Rows("I_MILL_DT", "SR_NO, PU_NO_SR", "ENT_NO = @p1", n))
+        Assert.Equal(1, b.DataDelete_ROLL(n, pieces, 11001))
+        Assert.Null(b.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n))
+        Assert.Equal("", Rows("I_MILL_DT", "SR_NO", "ENT_NO = @p1", n))
+        Assert.Equal("1,0;2,0;3,0", Rows("T_PU_DT", "NO_SR, CP", "ENT_NO = 11001 ORDER BY NO_SR"))
+        Assert.Equal("P", Db.Scalar("SELECT STATUS FROM T_PURCHASE WHERE CO_PATH = @p0 AND ENT_NO = 11001", Co))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    <Fact>
+    Public Sub MultiMillIssueTakesTickedPiecesReleasesTheOthersAndDeleteReleasesAll()
+        Dim b As New BLogic_I_Tran_Inv_Proc_Issue_Multi(), n = NextNo("I_MILL_CH")
+        Purchase(11002)
+        Db.Execute("UPDATE T_PU_DT SET CP = '1' WHERE CO_PATH = @p0 AND ENT_NO = 11002 AND NO_SR = 2", Co)
+        Dim pieces = Grid(MultiCols, "col_dtl_qty=40;col_dtl_pu_nosr=1;col_dtl_pu_entno=11002;col_dtl_pu_item_srno=1;col_dtl_cp=True",
+                                     "col_dtl_qty=35;col_dtl_pu_nosr=2;col_dtl_pu_entno=11002;col_dtl_pu_item_srno=1;col_dtl_cp=False")
+        Assert.Equal(1, b.SaveDataObj(MillIssue(), Grid(MultiIssCols, "col_iss_pcs=1;col_iss_qty=40", "col_iss_pcs=1;col_iss_qty=35"), pieces, 1, 11002))
+        Dim got = b.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n)
+        Assert.Equal(New Object() {5, 75D, 11010}, {got.T_CHLN_NO, got.T_ISS_QTY, got.T_ITEM_CODE})
+        Assert.Equal("1,1,40.000,P;2,2,35.000,P", Rows("I_MILL_DT", "SR_NO, PU_NO_SR, IT_QTY, CP", "ENT_NO = @p1 ORDER BY SR_NO", n))
+        Assert.Equal("1,40.000;2,35.000", Rows("I_MILL_CH_DTL", "NO_SR, ISS_DTL_QTY", "ENT_NO = @p1 ORDER BY NO_SR", n))
+        Assert.Equal("1,1;2,0;3,0", Rows("T_PU_DT", "NO_SR, CP", "ENT_NO = 11002 ORDER BY NO_SR"))
+        got.T_REMARK_1 = "EDITED"
+        Assert.Equal(1, b.SaveDataObj(got, Grid(MultiIssCols, "col_iss_pcs=1;col_iss_qty=40"), Grid(MultiCols, "col_dtl_qty=40;col_dtl_pu_nosr=1;col_dtl_pu_entno=11002;col_dtl_pu_item_srno=1;col_dtl_cp=True"), 2, 11002))
+        Assert.Equal("1;1", Rows("I_MILL_DT", "SR_NO", "ENT_NO = @p1", n) & ";" & Rows("I_MILL_CH_DTL", "NO_SR", "ENT_NO = @p1", n))
+        Assert.Equal(1, b.DataDelete_ROLL(n, pieces, 11002))
+        Assert.Null(b.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n))
+        Assert.Equal("", Rows("I_MILL_DT", "SR_NO", "ENT_NO = @p1", n) & Rows("I_MILL_CH_DTL", "NO_SR", "ENT_NO = @p1", n))
+        Assert.Equal("1,0;2,0;3,0", Rows("T_PU_DT", "NO_SR, CP", "ENT_NO = 11002 ORDER BY NO_SR"))
+        Assert.Equal("C", Db.Scalar("SELECT STATUS FROM T_PURCHASE WHERE CO_PATH = @p0 AND ENT_NO = 11002", Co))
         Assert.Empty(Boxes.Texts)
     End Sub
 End Class
