@@ -349,4 +349,101 @@ Public Class ProductionStockTests
         Assert.Equal("C", Db.Scalar("SELECT STATUS FROM T_PURCHASE WHERE CO_PATH = @p0 AND ENT_NO = 11002", Co))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    ' ---- totals: balances, pending and closed lines ----
+
+    <Fact>
+    Public Sub JobIssueLinesCarryTheBalanceAndCloseOnlyWhenPiecesQuantityAndKgsAreAllReceived()
+        Dim b As New BLogic_I_Job_Issue(), n = NextNo("I_JOB_ISSUE")
+        Dim o As New Obj_I_Job_Issue With {.T_CCHLN_NO = "9", .T_NCCHLN_NO = "JW9", .T_CHLN_DATE = "15/04/2024", .T_AC_CODE = 11002}
+        Assert.Equal(1, b.SaveDataObj(o, Grid(JobIssueCols, "col_srno=1;col_pcs=10;col_qty=50;col_kgs=5;col_r_pcs=4;col_r_qty=20",
+                                                          "col_srno=2;col_pcs=10;col_qty=50;col_r_pcs=10;col_r_qty=50",
+                                                          "col_srno=3;col_pcs=10;col_qty=50;col_kgs=5;col_r_pcs=10;col_r_qty=50"), 1, 1, Nothing, "MULTI"))
+        Assert.Equal("1,6,30.000,5.000,P,9,JW9,LAST;2,0,0.000,0.000,C,9,JW9,LAST;3,0,0.000,5.000,P,9,JW9,LAST",
+                     Rows("I_JOB_ISSUE", "NO_SR, BAL_PCS, BAL_QTY, BAL_KGS, PENDING, CCHLN_NO, LOT_NO, LAST_YEAR", "ENT_NO = @p1 ORDER BY NO_SR", n))
+        Assert.Equal(1, b.DataDelete_ROLL(n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    <Fact>
+    Public Sub MillIssueWithoutPieceLinesStoresOneLineOfTheHeaderTotals()
+        Dim one As New BLogic_I_Tran_Inv_Proc_Issue(), multi As New BLogic_I_Tran_Inv_Proc_Issue_Multi(), n = NextNo("I_MILL_CH")
+        Assert.Equal(1, one.SaveDataObj(MillIssue(), Grid(MultiIssCols), Grid(MillCols), 1, 0))
+        Assert.Equal(1, multi.SaveDataObj(MillIssue(), Grid(MultiIssCols), Grid(MultiCols), 1, 0))
+        Assert.Equal("1,2,75.000,7.500,75.000,P;1,2,75.000,7.500,75.000,P",
+                     Rows("I_MILL_DT", "SR_NO, IT_PCS, IT_QTY, IT_KGS, IT_QTY_TP, CP", "ENT_NO IN (@p1, @p2) ORDER BY ENT_NO", n, n + 1))
+        Assert.Equal(1, one.DataDelete_ROLL(n, Grid(MillCols), 0))
+        Assert.Equal(1, multi.DataDelete_ROLL(n + 1, Grid(MultiCols), 0))
+        Assert.Equal("", Rows("I_MILL_DT", "SR_NO", "ENT_NO IN (@p1, @p2)", n, n + 1))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    ' ---- links on other tables ----
+
+    <Fact>
+    Public Sub EditingAMillIssueMovesItsMillReceiptToTheNewItem()
+        Dim one As New BLogic_I_Tran_Inv_Proc_Issue(), multi As New BLogic_I_Tran_Inv_Proc_Issue_Multi(), n = NextNo("I_MILL_CH")
+        Db.Execute("DELETE FROM I_MILL_IT WHERE CO_PATH = @p0 AND SND_ENTNO IN (@p1, @p2, 11999)", Co, n, n + 1)
+        For Each receipt In {n, n + 1, 11999}
+            Db.Execute("INSERT INTO I_MILL_IT (CO_PATH, SND_ENTNO, ITEM_CODE) VALUES (@p0, @p1, 11010)", Co, receipt)
+        Next
+        Assert.Equal(1, one.SaveDataObj(MillIssue(), Grid(MultiIssCols), Grid(MillCols), 1, 0))
+        Assert.Equal(1, multi.SaveDataObj(MillIssue(), Grid(MultiIssCols), Grid(MultiCols), 1, 0))
+        Dim a = one.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & n), c = multi.GetDataObj("VW_I_MILL_CH", "ENT_NO = " & (n + 1))
+        a.T_ITEM_CODE = 11020 : c.T_ITEM_CODE = 11030
+        Assert.Equal(1, one.SaveDataObj(a, Grid(MultiIssCols), Grid(MillCols), 2, 0))
+        Assert.Equal(1, multi.SaveDataObj(c, Grid(MultiIssCols), Grid(MultiCols), 2, 0))
+        Assert.Equal(n & ",11020;" & (n + 1) & ",11030;11999,11010", Rows("I_MILL_IT", "SND_ENTNO, ITEM_CODE", "SND_ENTNO IN (@p1, @p2, 11999) ORDER BY SND_ENTNO", n, n + 1))
+        one.DataDelete_ROLL(n, Grid(MillCols), 0) : multi.DataDelete_ROLL(n + 1, Grid(MultiCols), 0)
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    ' ---- a save that fails is rolled back as a whole ----
+
+    <Fact>
+    Public Sub ALineThatCannotBeStoredLeavesNoHeaderBehind()
+        Dim n = NextNo("L_PRODUCTION")
+        Db.Execute("INSERT INTO L_PRODUCTION_DETAIL (CO_PATH, ENT_NO, SR_NO, WORKER_CODE) VALUES (@p0, @p1, 1, 11009)", Co, n)
+        Dim o As New Obj_L_Production With {.T_MACHINE_NO = "M3", .T_FOLD_DATE = "15/04/2024"}
+        Assert.Equal(0, New BLogic_L_Production().SaveDataObj(o, Grid("col_WORKER_CODE COL_IT_QTY COL_IT_RATE COL_IT_AMT", "col_WORKER_CODE=11001"), 1))
+        Assert.Equal("", Rows("L_PRODUCTION", "ENT_NO", "ENT_NO = @p1", n))
+        Assert.Equal("1,11009", Rows("L_PRODUCTION_DETAIL", "SR_NO, WORKER_CODE", "ENT_NO = @p1", n))
+        Db.Execute("DELETE FROM L_PRODUCTION_DETAIL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)
+        Dim c = NextNo("I_SL_CHALLAN")
+        StageRolls("1,1,11010,40,D1", "1,1,11010,40,D1")
+        Assert.Equal(0, New BLogic_I_Sl_Challan_Text().SaveData_ROLL(Challan(), Grid(ChallanCols, "col_item_cd=11010;Col_stk_cp=P"), Nothing, 1, "T11_SL_DETAIL"))
+        Assert.Equal("", Rows("I_SL_CHALLAN", "ENT_NO", "ENT_NO = @p1", c) & Rows("I_SL_CH_IT", "ENT_NO", "ENT_NO = @p1", c))
+        Assert.Equal(2, Boxes.Texts.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AnEditThatCannotBeStoredKeepsTheEntryAsItWas()
+        Dim emb As New BLogic_I_Emb_Inward(), e = NextNo("I_EMB_INWARD")
+        Dim o As New Obj_I_Emb_Inward With {.T_VouNo = 16, .T_InwardDate = "15/04/2024", .T_CREATED_TIME = "15/04/2024 10:00:00", .T_MODIFY_TIME = "16/04/2024 10:00:00"}
+        Assert.Equal(1, emb.SaveDataObj(o, Grid(EmbCols, "ColSrNo=1;ColDesignNo=D1", "ColSrNo=2;ColDesignNo=D2"), 1, 0, "MULTI"))
+        o.T_Ent_No = e
+        Assert.Equal(0, emb.SaveDataObj(o, Grid(EmbCols, "ColSrNo=1;ColDesignNo=D3", "ColSrNo=1;ColDesignNo=D4"), 2, 0, "MULTI"))
+        Assert.Equal("1,D1;2,D2", Rows("I_EMB_INWARD", "SRNO, DESIGNNO", "ENT_NO = @p1 ORDER BY SRNO", e))
+        emb.DataDelete_ROLL(e)
+        Dim job As New BLogic_I_Job_Issue(), j = NextNo("I_JOB_ISSUE")
+        Dim issue As New Obj_I_Job_Issue With {.T_CHLN_DATE = "15/04/2024"}
+        Assert.Equal(1, job.SaveDataObj(issue, Grid(JobIssueCols, "col_srno=1;col_rem1=OLD"), 1, 0, JobPieces("1,1,25,2,A"), "MULTI"))
+        issue.T_ENT_NO = j
+        Assert.Equal(0, job.SaveDataObj(issue, Grid(JobIssueCols, "col_srno=1;col_rem1=NEW"), 2, 0, JobPieces("1,1,25,2,B", "1,1,25,2,C"), "MULTI"))
+        Assert.Equal("1,OLD", Rows("I_JOB_ISSUE", "NO_SR, REMARK_1", "ENT_NO = @p1", j))
+        Assert.Equal("1,1,A", Rows("I_JOB_DT", "SR_NO, NO_SR, REMARK_1", "ENT_NO = @p1", j))
+        job.DataDelete_ROLL(j)
+        Assert.Equal(2, Boxes.Texts.Count)
+    End Sub
+
+    ' ---- a harmless mistake the code checks ----
+
+    <Fact>
+    Public Sub EditingAChallanThatIsNotStoredReturnsMinusOneAndWritesNothing()
+        Dim o = Challan()
+        o.T_ENT_NO = 11999
+        Assert.Equal(-1, New BLogic_I_Sl_Challan().SaveData_ROLL(o, Grid(ChallanCols, "col_item_cd=11010;Col_stk_cp=P"), Nothing, 2))
+        Assert.Equal("", Rows("I_SL_CHALLAN", "ENT_NO", "ENT_NO = 11999") & Rows("I_SL_CH_IT", "ENT_NO", "ENT_NO = 11999"))
+        Assert.Empty(Boxes.Texts)
+    End Sub
 End Class
