@@ -18,3 +18,9 @@ CREATE TABLE STP_SETTING (
   COL_LEFTRIGHT varchar(10),
   PRIMARY KEY (FILE_NAME, COL_NAME)
 );
+
+-- The print-term lines that Co_Set_Field reads when a company is chosen, blank until a user fills them.
+INSERT INTO STP_FUNCTION (FILE_NAME, LINE_NO, NOTE1) VALUES
+  ('SALES', 1, ''), ('SALES', 2, ''), ('SALES', 3, ''), ('SALES', 4, ''), ('SALES', 5, ''), ('SALES', 6, ''),
+  ('SALES', 7, ''), ('SALES', 11, ''), ('SALES', 12, ''), ('SALES', 13, ''), ('SALES', 14, ''),
+  ('SL_CHALLAN', 1, ''), ('SL_CHALLAN', 2, ''), ('SL_CHALLAN', 3, '');

@@ -29,17 +29,6 @@ Public Module Db
                         New Date(2024, 4, 1), New Date(2025, 3, 31))
             End If
         End Using
-        Using cn As New SqlConnection(EltaNex.EltaNex.All1_sSQL_strg)
-            cn.Open()
-            If Scalar(cn, "SELECT COUNT(*) FROM STP_FUNCTION WHERE FILE_NAME = 'SALES'") = 0 Then
-                For Each line In {1, 2, 3, 4, 5, 6, 7, 11, 12, 13, 14}
-                    Execute(cn, "INSERT INTO STP_FUNCTION (FILE_NAME, LINE_NO, NOTE1) VALUES ('SALES', @p0, @p1)", line, "TERM " & line)
-                Next
-                For Each line In {1, 2, 3}
-                    Execute(cn, "INSERT INTO STP_FUNCTION (FILE_NAME, LINE_NO, NOTE1) VALUES ('SL_CHALLAN', @p0, @p1)", line, "CHALLAN TERM " & line)
-                Next
-            End If
-        End Using
         EltaNex.EltaNex.ccc_co_path = coPath
         EltaNex.EltaNex.Co_Set_Field()
     End Sub
