@@ -1,0 +1,107 @@
+Imports Js_DataGridView
+Imports SybeLor.LibAlveZo.BusinessLogic
+Imports SybeLor.LibAlveZo.Objects
+
+''' <summary>
+''' 009's cash, bank, agency and commission vouchers through the SQL Server stand-in, in company T13: each saved new
+''' with its lines, ledger postings and the bills it adjusts, read back, edited and deleted, then the rules they rest on.
+''' </summary>
+Public Class CashAgencyVoucherTests
+    Implements IDisposable
+
+    Private Const Co = "T13"
+    Private ReadOnly Boxes As New MsgBoxWatcher()
+
+    Public Sub New()
+        Db.UseCompany(Co)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Boxes.Dispose()
+    End Sub
+
+    ' The names as the classes read them; where a class spells a column two ways (one column where the grid ignores
+    ' case, two under Mono) both stand here, and a line's value goes to both.
+    Private Const CashCols = "Col_AgcySrNo Col_AmtBC Col_CloseBill Col_From_Adjusted_EntNo Col_From_Adjusted_SpType Col_PerBC Col_Rd_PQ " &
+        "Col_Rd_pcs Col_Rd_qty Col_Sral_no Col_Tr_Code Col_amt1 Col_amt2 Col_amt3 Col_amt4 Col_amt5 Col_amt6 Col_amt7 Col_amtBC Col_per1 " &
+        "Col_per2 Col_per3 Col_per4 Col_per5 Col_per6 Col_per7 Col_perBC Col_pm1 Col_pm2 Col_pm3 Col_pm4 Col_pm5 Col_pm6 Col_pm7 " &
+        "col_TaxableAmt col_addless6_code col_addless7_code col_adj col_amt1 col_amt2 col_amt3 col_amt4 col_amt5 col_amt6 col_amt7 " &
+        "col_billdate col_cp col_date col_invamt col_invno col_note col_nw_old col_os_days col_osamt col_part_rec col_part_recRg col_per1 " &
+        "col_per2 col_per3 col_per4 col_per5 col_per6 col_per7 col_pm1 col_pm2 col_pm3 col_pm4 col_pm5 col_pm6 col_pm7 col_rd_pend " &
+        "col_rg_pend col_sp_type col_tds_amt col_total_Addless col_xx_ent"
+    Private Const ItemCols = "COL_IT_CASES COL_it_PackPcs COL_it_Packing col_add_amt1 col_add_per1 col_amt col_cut col_dis_amt1 " &
+        "col_dis_amt2 col_dis_per1 col_dis_per2 col_fold col_item_cd col_net_amt col_pcs col_qty col_qty1 col_rate col_rd_amt1 " &
+        "col_rd_rate1 col_ref_OrderSrno col_ref_Orderno col_rem1 col_rem2 col_stock_cp col_unit_cd col_xx_ent_no col_xx_sr_no"
+    Private Const ChqCols = "Col_ChqBank_Code col_chqamt col_chqbank col_chqdate col_chqno"
+    Private Const UnadjustCols = "Unadjust_XX_Entno Unadjust_sp_type"
+    Private Const AgcyCommiCols = "Col_AdjustAmt Col_xx_Ent col_CommiAmt col_Commidate col_NcVou_no col_cp col_nw_old col_sp_type col_xx_ent"
+    Private Const CommiCols = "ColBillAmt ColBillDt ColBillNo ColCommiAmt ColCommiPer ColOldNew ColPaidDt ColPartyCode ColRem1 ColType ColXXEntNo"
+
+    ''' <summary>A screen's grid: the columns named, one line per "column=value;..." (other cells "0", dates
+    ''' 10/05/2024), and the empty new line a screen keeps at the end.</summary>
+    Private Shared Function Grid(columns$, ParamArray lines$()) As Js1_DataGridView
+        Dim g As New Js1_DataGridView()
+        For Each c In columns.Split(" "c)
+            g.Columns.Add(c, c)
+        Next
+        For Each line In lines
+            Dim r = g.Rows(g.Rows.Add())
+            For Each cell As DataGridViewCell In r.Cells
+                Dim n = cell.OwningColumn.Name
+                cell.Value = If(n.ToLower().EndsWith("date") OrElse n.EndsWith("Dt"), "10/05/2024", "0")
+            Next
+            For Each pair In line.Split(";"c).Where(Function(p) p <> "")
+                For Each cell As DataGridViewCell In r.Cells
+                    If String.Equals(cell.OwningColumn.Name, pair.Split("="c)(0), StringComparison.OrdinalIgnoreCase) Then cell.Value = pair.Split("="c)(1)
+                Next
+            Next
+        Next
+        Return g
+    End Function
+
+    ' ---- one test a job: save new with its lines, postings and bills, read back, edit, delete ----
+
+    <Fact>
+    Public Sub CashOldFormSavesReadsBackEditsReturnsTheChequeAndDeletes()
+        Db.Execute("DELETE FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 301", Co)
+        Db.Execute("INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', 301, 0, 'P')", Co)
+        Db.Execute("DELETE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 302", Co)
+        Db.Execute("INSERT INTO T_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, PEND) VALUES (@p0, '1SL', 302, 'P')", Co)
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=301;col_invno=S1;col_adj=600;col_pm1=-;col_amt1=10",
+                     "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=302;col_invno=S2;col_adj=400")
+        Dim o As New Obj_T_Cash_Mn With {.T_SRAL_NO = 5, .T_NCSRAL_NO = "R5", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2,
+            .T_REC_DATE = "10/05/2024", .T_REC_AMT = 1000, .T_ACC_BILL = "B", .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
+        Dim b As New BLogic_T_Cash_OldMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, "", 0))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        ' bank and party rows, and the discount of the first bill as a pair (sr 2 and 3)
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO < 4", Co, n))
+        Assert.Equal(1000D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
+        Assert.Equal(10D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 2", Co, n)))
+        Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 301", Co))
+        Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 302", Co))
+
+        Dim back = b.GetDataObj("VW_T_CASH_MN", "ent_no = " & n)
+        Assert.Equal({1000D, 2D, 5D}, {back.T_REC_AMT, back.T_AC_CODE, back.T_SRAL_NO})
+        Assert.Equal(New Date(2024, 5, 10), CDate(back.T_REC_DATE))
+        back.T_REC_AMT = 900
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "R", "F", 21, 22, 23, 24, 25, 26, 27, "B", 0))
+        Assert.Equal(900D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+
+        ' the cheque comes back: lines and discounts go, the bills are pending again, the pair is reversed as 102 and 103
+        back.T_RT_DATE = "20/05/2024"
+        Assert.Equal(1, b.Cheq_Return_Data(n, g, "R", back))
+        Assert.Equal(True, Db.Scalar("SELECT CHQ_RETURN FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND ACC_PAY = 'X' AND SR_NO IN (0, 1, 102, 103)", Co, n))
+        Assert.Equal(900D, CDec(Db.Scalar("SELECT DR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 102", Co, n)))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 301", Co))
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 302", Co))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g, "R"))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+        Assert.Null(b.GetDataObj("VW_T_CASH_MN", "ent_no = " & n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+End Class
