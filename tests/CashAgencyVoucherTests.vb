@@ -104,4 +104,54 @@ Public Class CashAgencyVoucherTests
         Assert.Null(b.GetDataObj("VW_T_CASH_MN", "ent_no = " & n))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    <Fact>
+    Public Sub CashNewFormSavesReadsBackEditsReturnsTheChequeAndDeletes()
+        For Each q In {"DELETE FROM T_SALES WHERE CO_PATH = @p0 AND ENT_NO = 311", "DELETE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 313",
+                         "DELETE FROM T_TRANDATA WHERE CO_PATH = @p0 AND ENT_NO IN (311, 312)", "DELETE FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 312",
+                         "INSERT INTO T_SALES (CO_PATH, ENT_NO, OPEN_CLOSE) VALUES (@p0, 311, 'P')",
+                         "INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', 311, 0, 'P')",
+                         "INSERT INTO T_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, OPEN_CLOSE, PEND) VALUES (@p0, '1SL', 313, 'P', 'P')",
+                         "INSERT INTO T_CASH_MN (CO_PATH, ENT_NO, TO_ADJUSTED_ENTNO, LOCK_ENTRY) VALUES (@p0, 312, 0, '')",
+                         "INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, ACC_PAY) VALUES (@p0, '1CB', 312, 0, 'A')"}
+            Db.Execute(q, Co)
+        Next
+        ' a sale and an old bill closed by this receipt, and an earlier on-account receipt (312) set against them
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=311;Col_CloseBill=C;col_adj=500;col_pm1=-;col_amt1=5",
+                     "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=313;Col_CloseBill=C;col_adj=300",
+                     "col_nw_old=;col_sp_type=1CB;col_xx_ent=312;Col_From_Adjusted_EntNo=312;Col_From_Adjusted_SpType=1CB;col_adj=-200")
+        Dim o As New Obj_T_Cash_Adjusted_Mn With {.T_SRAL_NO = 7, .T_NCSRAL_NO = "R7", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2,
+            .T_REC_DATE = "11/05/2024", .T_REC_AMT = 600, .T_ACC_BILL = "B", .T_CHQ_DATE = "11/05/2024", .T_RT_DATE = "11/05/2024"}
+        Dim b As New BLogic_T_Cash_NewMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, 28, "", 0, 0, Grid(UnadjustCols)))
+        Assert.Equal(3, Db.Scalar("SELECT COUNT(*) FROM T_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+        Assert.Equal(600D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
+        Assert.Equal("C", Db.Scalar("SELECT OPEN_CLOSE FROM T_SALES WHERE CO_PATH = @p0 AND ENT_NO = 311", Co))
+        Assert.Equal("C", Db.Scalar("SELECT OPEN_CLOSE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 313", Co))
+        Assert.Equal(n & " YES", Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 312", Co) & " " & Db.Scalar("SELECT LOCK_ENTRY FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 312", Co))
+        Assert.Equal("X", Db.Scalar("SELECT ACC_PAY FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = 312", Co))
+
+        Dim back = b.GetDataObj("VW_T_CASH_MN", "ent_no = " & n)
+        Assert.Equal({600D, 2D, 7D}, {back.T_REC_AMT, back.T_AC_CODE, back.T_SRAL_NO})
+        back.T_REC_AMT = 650
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "R", "F", 21, 22, 23, 24, 25, 26, 27, 28, "B", 0, 0, Grid(UnadjustCols)))
+        Assert.Equal(650D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+
+        back.T_RT_DATE = "20/05/2024"
+        Assert.Equal(1, b.Cheq_Return_Data(n, g, "R", back))
+        Assert.Equal(New Date(2024, 5, 20), Db.Scalar("SELECT RT_DATE FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1 AND CHQ_RETURN = 1", Co, n))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND ACC_PAY = 'X' AND SR_NO IN (0, 1, 102, 103)", Co, n))
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 313", Co))
+
+        ' delete: the closed bills open again and the earlier receipt is unlocked and adjustable again
+        Assert.Equal(1, b.DataDelete_ROLL(n, g, "R"))
+        Assert.Null(b.GetDataObj("VW_T_CASH_MN", "ent_no = " & n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+        Assert.Equal("P P", Db.Scalar("SELECT OPEN_CLOSE FROM T_SALES WHERE CO_PATH = @p0 AND ENT_NO = 311", Co) & " " & Db.Scalar("SELECT OPEN_CLOSE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 313", Co))
+        Assert.Equal("0 ", Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 312", Co) & " " & Db.Scalar("SELECT LOCK_ENTRY FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 312", Co))
+        Assert.Equal("A", Db.Scalar("SELECT ACC_PAY FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = 312", Co))
+        Assert.Empty(Boxes.Texts)
+    End Sub
 End Class
