@@ -154,4 +154,59 @@ Public Class CashAgencyVoucherTests
         Assert.Equal("A", Db.Scalar("SELECT ACC_PAY FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = 312", Co))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    <Fact>
+    Public Sub AgencyBillSavesReadsBackKeepsTheSecondQuantityOnEditAndDeletes()
+        Dim g = Grid(ItemCols, "col_item_cd=1;col_qty=10;col_qty1=5;col_rate=100;col_amt=1000;col_stock_cp=C",
+                     "col_item_cd=2;col_qty=2;col_qty1=7.5;col_rate=50;col_amt=100;col_stock_cp=C")
+        Dim o As New Obj_T_Agency With {.T_TR_CODE = 1, .T_SRAL_NO = 1, .T_NCBILL_NO = "A1", .T_BILL_DATE = "12/05/2024", .T_CHLN_DATE = "12/05/2024",
+            .T_ORD_DATE = "12/05/2024", .T_LR_DATE = "12/05/2024", .T_DUE_DATE = "12/05/2024", .T_CREATED_TIME = "12/05/2024", .T_MODIFY_TIME = "13/05/2024",
+            .T_DL_CODE = 3, .T_AC_CODE = 2, .T_TO_QTY = 12, .T_TO_QTY1 = 12.5D, .T_NET_TOT = 1100, .T_STATUS = "P"}
+        Dim b As New BLogic_T_Agency(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_AGENCY WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "A"))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_ITEM WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        ' the paired postings: the buyer debited under 1SL, the supplier credited under 1PU, both pending
+        Assert.Equal(1100D, CDec(Db.Scalar("SELECT DR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = @p1 AND AC_CODE = 2 AND PEND = 'P'", Co, n)))
+        Assert.Equal(1100D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1PU' AND ENT_NO = @p1 AND AC_CODE = 3 AND PEND = 'P'", Co, n)))
+
+        Dim back = b.GetDataObj("VW_T_AGENCY", "ent_no = " & n)
+        Assert.Equal({1100D, 12.5D, 3D}, {back.T_NET_TOT, back.T_TO_QTY1, back.T_DL_CODE})
+        back.T_NET_TOT = 1200
+        back.T_MODIFY_TIME = "13/05/2024"
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "A"))
+        Assert.Equal(12.5D, CDec(Db.Scalar("SELECT TO_QTY1 FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1", Co, n))
+        Assert.Equal(1200D, CDec(Db.Scalar("SELECT DR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_ITEM WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g))
+        Assert.Null(b.GetDataObj("VW_T_AGENCY", "ent_no = " & n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_ITEM WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    <Fact>
+    Public Sub AgencyBillOfTheNewLedgerPostsToTheAgencyLedgerKeepsTheSecondQuantityAndDeletes()
+        Dim g = Grid(ItemCols, "col_item_cd=1;col_qty=10;col_qty1=4;col_rate=100;col_amt=1000", "col_item_cd=2;col_qty=1;col_qty1=4;col_rate=80;col_amt=80")
+        Dim o As New Obj_T_Agency With {.T_TR_CODE = 1, .T_SRAL_NO = 1, .T_NCBILL_NO = "N1", .T_BILL_DATE = "12/05/2024", .T_CHLN_DATE = "12/05/2024",
+            .T_ORD_DATE = "12/05/2024", .T_LR_DATE = "12/05/2024", .T_DUE_DATE = "12/05/2024", .T_CREATED_TIME = "12/05/2024", .T_MODIFY_TIME = "13/05/2024",
+            .T_DL_CODE = 3, .T_AC_CODE = 2, .T_TO_QTY1 = 8, .T_NET_TOT = 1080}
+        Dim b As New BLogic_NNN_T_Agency(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_AGENCY WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "A"))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1", Co, n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1", Co, n))
+
+        Dim back = b.GetDataObj("VW_T_AGENCY", "ent_no = " & n)
+        Assert.Equal(8D, back.T_TO_QTY1)
+        back.T_NET_TOT = 1000
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "A"))
+        Assert.Equal(8D, CDec(Db.Scalar("SELECT TO_QTY1 FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(1000D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_AGENCY_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1PU' AND ENT_NO = @p1", Co, n)))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_TRANDATA WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Empty(Boxes.Texts)
+    End Sub
 End Class
