@@ -209,4 +209,45 @@ Public Class CashAgencyVoucherTests
                         Db.Scalar("SELECT COUNT(*) FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    <Fact>
+    Public Sub AgencyVoucherOldFormSavesReadsBackEditsAndDeletes()
+        For Each q In {"DELETE FROM T_TRANDATA WHERE CO_PATH = @p0 AND ENT_NO = 321", "DELETE FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 322",
+                       "INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', 321, 0, 'P')",
+                       "INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1PU', 321, 0, 'P')",
+                       "INSERT INTO T_AGENCY_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, PEND) VALUES (@p0, '1SL', 322, 'P')"}
+            Db.Execute(q, Co)
+        Next
+        ' an agency bill of this year (its paired postings) and an old one, paid by two cheques; the voucher pair and the four rows of a discount post under 1VOU
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=321;col_adj=700;col_pm1=-;col_amt1=7",
+                     "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=322;col_adj=300")
+        Dim chq = Grid(ChqCols, "col_chqno=111;col_chqamt=600;col_chqbank=SBI", "col_chqno=112;col_chqamt=400;col_chqbank=BOB")
+        Dim o As New Obj_T_Agency_Cash_Mn With {.T_SRAL_NO = 3, .T_NCSRAL_NO = "V3", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_SUP_CODE = 3,
+            .T_REC_DATE = "14/05/2024", .T_REC_AMT = 1000, .T_ACC_BILL = "B", .T_CHQ_DATE = "14/05/2024", .T_RT_DATE = "14/05/2024", .T_COMMI_DATE = "  /  /"}
+        Dim b As New BLogic_T_Agcy_CashMn_OldPay(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, "", chq))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(1000D, CDec(Db.Scalar("SELECT SUM(CHQ_AMT) FROM T_AGENCY_CHQDETAIL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(6, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1", Co, n))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND ENT_NO = 321 AND PEND = 'C'", Co))
+        Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 322", Co))
+
+        Dim back = b.GetDataObj("VW_T_AGENCY_CASH_MN", "ent_no = " & n)
+        Assert.Equal({1000D, 2D, 3D}, {back.T_REC_AMT, back.T_AC_CODE, back.T_SUP_CODE})
+        back.T_REC_AMT = 1100
+        back.T_COMMI_DATE = "  /  /"
+        chq = Grid(ChqCols, "col_chqno=111;col_chqamt=1100;col_chqbank=SBI")
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "R", "F", 21, 22, 23, 24, 25, 26, 27, "B", chq))
+        Assert.Equal(1100D, CDec(Db.Scalar("SELECT SUM(CHQ_AMT) FROM T_AGENCY_CHQDETAIL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(6, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1", Co, n))
+        Assert.Equal(1100D, CDec(Db.Scalar("SELECT REC_AMT FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g, "R"))
+        Assert.Null(b.GetDataObj("VW_T_AGENCY_CASH_MN", "ent_no = " & n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CHQDETAIL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND ENT_NO = 321 AND PEND = 'P'", Co))
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 322", Co))
+        Assert.Empty(Boxes.Texts)
+    End Sub
 End Class
