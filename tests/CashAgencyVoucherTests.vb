@@ -310,4 +310,67 @@ Public Class CashAgencyVoucherTests
                      Db.Scalar("SELECT ACC_PAY FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1", Co, k + 3))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    <Fact>
+    Public Sub AgencyCommissionVoucherSavesMarksTheReceiptsPaidReadsBackEditsAndDeletes()
+        Db.Execute("DELETE FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO IN (351, 352)", Co)
+        Db.Execute("INSERT INTO T_AGENCY_CASH_MN (CO_PATH, ENT_NO, CPAID_NCVOU_NO) VALUES (@p0, 351, ''), (@p0, 352, '')", Co)
+        Dim g = Grid(AgcyCommiCols, "col_cp=C;col_nw_old=N;col_sp_type=1VOU;col_xx_ent=351;col_CommiAmt=40;Col_AdjustAmt=40",
+                     "col_cp=C;col_nw_old=N;col_sp_type=1VOU;col_xx_ent=352;col_CommiAmt=60;Col_AdjustAmt=60")
+        Dim o As New Obj_T_Agency_Commi_Mn With {.T_VOU_NO = 8, .T_NCVOU_NO = "8", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2,
+            .T_REC_DATE = "17/05/2024", .T_CHQ_DATE = "17/05/2024", .T_REC_AMT = 100, .T_COMMI_AMT = 100}
+        Dim b As New BLogic_T_Agcy_Commi_Vou(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_AGENCY_COMMI_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "", 0, 0))
+        Assert.Equal(100D, CDec(Db.Scalar("SELECT SUM(COMMI_AMT) FROM T_AGENCY_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO IN (351, 352) AND CPAID_NCVOU_NO = '8'", Co))
+
+        Dim back = b.GetDataObj("VW_T_AGENCY_COMMI_MN", "ent_no = " & n)
+        Assert.Equal({100D, 8D}, {back.T_REC_AMT, back.T_VOU_NO})
+        back.T_REC_AMT = 40
+        Assert.Equal(1, b.SaveData_ROLL(back, Grid(AgcyCommiCols, "col_cp=C;col_nw_old=N;col_sp_type=1VOU;col_xx_ent=351;col_CommiAmt=40"), Nothing, 2, "R", "", 0, 0))
+        Assert.Equal(1, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(40D, CDec(Db.Scalar("SELECT REC_AMT FROM T_AGENCY_COMMI_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n)))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g, "R"))
+        Assert.Null(b.GetDataObj("VW_T_AGENCY_COMMI_MN", "ent_no = " & n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO IN (351, 352) AND CPAID_NCVOU_NO = ''", Co))
+        Assert.Empty(Boxes.Texts)
+    End Sub
+
+    <Fact>
+    Public Sub BrokerCommissionVoucherStampsTheBillsReadsBackEditsAndDeletesClearingThem()
+        For Each q In {"DELETE FROM T_SALES WHERE CO_PATH = @p0 AND ENT_NO = 361", "DELETE FROM T_SL_RETU WHERE CO_PATH = @p0 AND ENT_NO = 362",
+                       "DELETE FROM T_JV_GST WHERE CO_PATH = @p0 AND ENT_NO = 363", "DELETE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 364",
+                       "INSERT INTO T_SALES (CO_PATH, ENT_NO) VALUES (@p0, 361)", "INSERT INTO T_SL_RETU (CO_PATH, ENT_NO) VALUES (@p0, 362)",
+                       "INSERT INTO T_JV_GST (CO_PATH, ENT_NO) VALUES (@p0, 363)", "INSERT INTO T_OS_BILL (CO_PATH, SP_TYPE, ENT_NO) VALUES (@p0, '1SL', 364)"}
+            Db.Execute(q, Co)
+        Next
+        Const Stamped = "SELECT (SELECT COUNT(*) FROM T_SALES WHERE CO_PATH = @p0 AND ENT_NO = 361 AND BRK_NCBILL_NO = @p1) + " &
+            "(SELECT COUNT(*) FROM T_SL_RETU WHERE CO_PATH = @p0 AND ENT_NO = 362 AND BRK_NCBILL_NO = @p1) + " &
+            "(SELECT COUNT(*) FROM T_JV_GST WHERE CO_PATH = @p0 AND ENT_NO = 363 AND BRK_NCBILL_NO = @p1) + " &
+            "(SELECT COUNT(*) FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 364 AND BRK_NCBILL_NO = @p1)"
+        Dim g = Grid(CommiCols, "ColType=SL;ColOldNew=N;ColXXEntNo=361;ColBillNo=S1;ColBillAmt=1000;ColCommiPer=1;ColCommiAmt=10;ColRem1=",
+                     "ColType=SLRT;ColOldNew=N;ColXXEntNo=362;ColBillNo=R1;ColBillAmt=-200;ColCommiPer=1;ColCommiAmt=-2;ColRem1=",
+                     "ColType=CRNT;ColOldNew=N;ColXXEntNo=363;ColBillNo=C1;ColBillAmt=-100;ColCommiPer=1;ColCommiAmt=-1;ColRem1=",
+                     "ColType=SL;ColOldNew=O;ColXXEntNo=364;ColBillNo=O1;ColBillAmt=500;ColCommiPer=1;ColCommiAmt=5;ColRem1=")
+        Dim o As New Obj_T_Commi_Mn With {.T_VOU_NO = 9, .T_NCVOU_NO = "BR9", .T_VOU_DATE = "18/05/2024", .T_BR_CODE = 4, .T_BILL_AMT = 1200, .T_COMMI_AMT = 12}
+        Dim b As New BLogic_T_Commi_Mn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_COMMI_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1 AND NCVOU_NO = 'BR9'", Co, n))
+        Assert.Equal(4, Db.Scalar(Stamped, Co, "BR9"))
+
+        Dim back = b.GetDataObj("VW_T_COMMI_MN", "ent_no = " & n)
+        Assert.Equal({12D, 4D, 9D}, {back.T_COMMI_AMT, back.T_BR_CODE, back.T_VOU_NO})
+        back.T_NCVOU_NO = "BR10"
+        Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1 AND NCVOU_NO = 'BR10'", Co, n))
+        Assert.Equal(4, Db.Scalar(Stamped, Co, "BR10"))
+
+        Assert.Equal(1, b.DataDelete_ROLL(n, g))
+        Assert.Null(b.GetDataObj("VW_T_COMMI_MN", "ent_no = " & n))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_COMMI_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(0, Db.Scalar(Stamped.Replace("= @p1", "IS NOT NULL"), Co))
+        Assert.Empty(Boxes.Texts)
+    End Sub
 End Class

@@ -252,8 +252,8 @@ Namespace BusinessLogic
                                        & " and ent_no=@EntNo"
                 TRAN_CMD.ExecuteNonQuery()
 
-                ' Walks every grid row, up to Rows.Count - 1.
-                For I = 0 To P_Dgv.Rows.Count - 1
+                ' Walks the same rows as the save, leaving out the grid's blank entry row.
+                For I = 0 To P_Dgv.Rows.Count - 2
                     If P_Dgv.Item("ColOldNew", I).Value.ToString.Trim = "N" Then
                         If P_Dgv.Item("ColType", I).Value.ToString.Trim = "SL" Then
                             TRAN_CMD.CommandText = "update T_SALES set BRK_NCBILL_NO=NULL where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("ColXXEntNo", I).Value) & ""
