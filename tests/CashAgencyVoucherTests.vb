@@ -373,4 +373,107 @@ Public Class CashAgencyVoucherTests
         Assert.Equal(0, Db.Scalar(Stamped.Replace("= @p1", "IS NOT NULL"), Co))
         Assert.Empty(Boxes.Texts)
     End Sub
+
+    ' ---- the rules the jobs rest on ----
+
+    <Fact>
+    Public Sub AgencyBillIsPostedSettledOnlyWhenItsReceiptsCoverItsNetTotal()
+        Dim n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_AGENCY WHERE CO_PATH = @p0", Co))
+        Db.Execute("DELETE FROM T_AGENCY_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = 9001", Co)
+        Db.Execute("INSERT INTO T_AGENCY_CASH_RPD (CO_PATH, ENT_NO, NO_SR, SP_TYPE, XX_ENT, NEW, ADJUST, TOT_DISC) VALUES (@p0, 9001, 0, '1SL', @p1, 'N', 620, 20), (@p0, 9001, 1, '1SL', @p1, 'N', 400, 0)", Co, n)
+        Dim o As New Obj_T_Agency With {.T_TR_CODE = 1, .T_SRAL_NO = 1, .T_BILL_DATE = "12/05/2024", .T_CHLN_DATE = "12/05/2024", .T_ORD_DATE = "12/05/2024",
+            .T_LR_DATE = "12/05/2024", .T_DUE_DATE = "12/05/2024", .T_CREATED_TIME = "12/05/2024", .T_MODIFY_TIME = "12/05/2024", .T_DL_CODE = 3, .T_AC_CODE = 2, .T_NET_TOT = 1000}
+        Dim b As New BLogic_T_Agency(), g = Grid(ItemCols, "col_item_cd=1;col_amt=600", "col_item_cd=2;col_amt=400")
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "A"))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1 AND PEND = 'C'", Co, n))
+        o.T_ENT_NO = n
+        o.T_NET_TOT = 1100
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 2, "A"))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE IN ('1SL', '1PU') AND ENT_NO = @p1 AND PEND = 'P'", Co, n))
+    End Sub
+
+    <Fact>
+    Public Sub CashVoucherTurnedOnAccountOnEditDropsItsBillLinesAndDiscountsAndReopensTheBills()
+        Db.Execute("DELETE FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 381", Co)
+        Db.Execute("INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', 381, 0, 'P')", Co)
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=381;col_adj=300;col_pm1=-;col_amt1=3", "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=381;col_adj=0")
+        Dim o As New Obj_T_Cash_Mn With {.T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_REC_DATE = "10/05/2024", .T_REC_AMT = 300, .T_ACC_BILL = "B",
+            .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
+        Dim b As New BLogic_T_Cash_OldMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, "", 0))
+        Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 381", Co))
+        o.T_ENT_NO = n
+        o.T_ACC_BILL = "A"
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 2, "R", "F", 21, 22, 23, 24, 25, 26, 27, "B", 0))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO IN (0, 1)", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO > 1", Co, n) * 10)
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 381", Co))
+    End Sub
+
+    <Fact>
+    Public Sub ChequeReturnIsUndoneWhenTheReturnDateIsBlank()
+        Dim o As New Obj_T_Cash_Adjusted_Mn With {.T_REC_PAY = "P", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_REC_DATE = "10/05/2024", .T_REC_AMT = 250,
+            .T_ACC_BILL = "A", .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
+        Dim b As New BLogic_T_Cash_NewMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        Dim g = Grid(CashCols)
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "P", "F", 21, 22, 23, 24, 25, 26, 27, 28, "", 0, 0, Grid(UnadjustCols)))
+        o.T_RT_DATE = "21/05/2024"
+        Assert.Equal(1, b.Cheq_Return_Data(n, g, "P", o))
+        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND ACC_PAY = 'X'", Co, n))
+        o.T_RT_DATE = ""
+        Assert.Equal(1, b.Cheq_Return_Data(n, g, "P", o))
+        Assert.Equal(False, Db.Scalar("SELECT CHQ_RETURN FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1 AND RT_DATE IS NULL", Co, n))
+        Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND ACC_PAY = 'A' AND SR_NO IN (0, 1)", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO > 1", Co, n) * 10)
+    End Sub
+
+    <Fact>
+    Public Sub NewCashVoucherClosesUnadjustedEntriesReleasesThoseTakenOutAndReopensThemOnDelete()
+        For Each q In {"DELETE FROM T_UNADJUST WHERE CO_PATH = @p0 AND ENT_NO = 391", "DELETE FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 392",
+                       "INSERT INTO T_UNADJUST (CO_PATH, ENT_NO, STATUS, TO_ADJUSTED_ENTNO) VALUES (@p0, 391, 'P', 0)",
+                       "INSERT INTO T_CASH_MN (CO_PATH, ENT_NO, TO_ADJUSTED_ENTNO, LOCK_ENTRY) VALUES (@p0, 392, 77, 'YES')"}
+            Db.Execute(q, Co)
+        Next
+        Dim g = Grid(CashCols, "col_nw_old=;col_sp_type=1UNLST;col_xx_ent=391;Col_From_Adjusted_EntNo=391;col_adj=100", "col_nw_old=;col_sp_type=1UNLST;col_xx_ent=0;col_adj=0")
+        Dim o As New Obj_T_Cash_Adjusted_Mn With {.T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_REC_DATE = "10/05/2024", .T_REC_AMT = 100,
+            .T_ACC_BILL = "B", .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
+        Dim b As New BLogic_T_Cash_NewMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, 28, "", 0, 0,
+                                        Grid(UnadjustCols, "Unadjust_sp_type=1CB;Unadjust_XX_Entno=392", "Unadjust_sp_type=1PU;Unadjust_XX_Entno=0")))
+        Assert.Equal("C " & n, Db.Scalar("SELECT STATUS FROM T_UNADJUST WHERE CO_PATH = @p0 AND ENT_NO = 391", Co) & " " & Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_UNADJUST WHERE CO_PATH = @p0 AND ENT_NO = 391", Co))
+        Assert.Equal("0 ", Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 392", Co) & " " & Db.Scalar("SELECT LOCK_ENTRY FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = 392", Co))
+        Assert.Equal(1, b.DataDelete_ROLL(n, g, "R"))
+        Assert.Equal("P 0", Db.Scalar("SELECT STATUS FROM T_UNADJUST WHERE CO_PATH = @p0 AND ENT_NO = 391", Co) & " " & Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_UNADJUST WHERE CO_PATH = @p0 AND ENT_NO = 391", Co))
+    End Sub
+
+    <Fact>
+    Public Sub FailedCashSaveIsRolledBackAsAWholeAndSaysWhy()
+        Dim n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))
+        ' a posting already stands under the voucher's number, so the ledger insert fails after the header went in
+        Db.Execute("INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO) VALUES (@p0, '1CB', @p1, 1)", Co, n)
+        Db.Execute("DELETE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 393", Co)
+        Db.Execute("INSERT INTO T_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, PEND) VALUES (@p0, '1SL', 393, 'P')", Co)
+        Dim o As New Obj_T_Cash_Mn With {.T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_REC_DATE = "10/05/2024", .T_REC_AMT = 300, .T_ACC_BILL = "B",
+            .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=393;col_adj=300", "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=393;col_adj=0")
+        Assert.Equal(0, New BLogic_T_Cash_OldMn().SaveData_ROLL(o, g, Nothing, 1, "R", "F", 21, 22, 23, 24, 25, 26, 27, "", 0))
+        Assert.Single(Boxes.Texts)
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n) +
+                        Db.Scalar("SELECT COUNT(*) FROM T_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
+        Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 393", Co))
+        Db.Execute("DELETE FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n)
+    End Sub
+
+    <Fact>
+    Public Sub CommissionVoucherWithANonNumericNumberOrAMissingEntryIsRefusedBeforeAnythingIsWritten()
+        Dim o As New Obj_T_Agency_Commi_Mn With {.T_NCVOU_NO = "C-8", .T_REC_DATE = "17/05/2024", .T_CHQ_DATE = "17/05/2024", .T_REC_AMT = 10}
+        Dim b As New BLogic_T_Agcy_Commi_Vou(), before = Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_COMMI_MN WHERE CO_PATH = @p0", Co)
+        Assert.Equal(0, b.SaveData_ROLL(o, Grid(AgcyCommiCols, "col_xx_ent=351", "col_xx_ent=352"), Nothing, 1, "R", "", 0, 0))
+        Assert.Single(Boxes.Texts)
+        o.T_ENT_NO = 99999
+        Assert.Equal(-1, b.SaveData_ROLL(o, Grid(AgcyCommiCols, "col_xx_ent=351", "col_xx_ent=352"), Nothing, 2, "R", "", 0, 0))
+        Assert.Equal(before, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_COMMI_MN WHERE CO_PATH = @p0", Co))
+        Assert.Equal(0, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND CPAID_NCVOU_NO = 'C-8'", Co))
+    End Sub
 End Class
