@@ -75,9 +75,9 @@ Public Class BLogic_Com_Function
     Public Sub Fill_ListView_Without_CoPath(ByRef P_ListView, ByVal P_Table, ByVal P_Code, ByVal P_Name, ByVal TP_Order_By, Optional ByVal P_Query = "NULL")
         Dim DT_FillListView_With_CoPath As New DataTable
         If P_Query = "NULL" Then
-            DT_FillListView_With_CoPath = Obj_DataAccess.GetRecordsByColumn_Without_CoPath(P_Table, "Top 40 " & P_Code & "," & TP_Order_By & "", P_Name, "NULL")
+            DT_FillListView_With_CoPath = Obj_DataAccess.GetRecordsByColumn_Without_CoPath(P_Table, "Top 40 " & P_Code & "," & P_Name & "", TP_Order_By, "NULL")
         Else
-            DT_FillListView_With_CoPath = Obj_DataAccess.GetRecordsByColumn_Without_CoPath(P_Table, "Top 40 " & P_Code & "," & TP_Order_By & "", P_Name, P_Query)
+            DT_FillListView_With_CoPath = Obj_DataAccess.GetRecordsByColumn_Without_CoPath(P_Table, "Top 40 " & P_Code & "," & P_Name & "", TP_Order_By, P_Query)
         End If
         If DT_FillListView_With_CoPath.Rows.Count > 0 Then
             P_ListView.DataSource = DT_FillListView_With_CoPath
@@ -90,7 +90,7 @@ Public Class BLogic_Com_Function
         DT_Sp_name = Obj_DataAccess.GetDataByReader_SP_Parameters(P_Sp_name, P_cmdParms)
 
         Dim DataGridTest As New DataTable
-        DataGridTest = GetData_ByExecuteNonQuery_WithOut_ByWhere(Nothing, "SELECT * FROM T_TEST")
+        DataGridTest = DT_Sp_name
 
         P_DataGridView.DataSource = Nothing
         P_DataGridView.DataSource = DataGridTest

@@ -170,9 +170,10 @@ Public Class BLogic_Com_Reports_Function
         Dim iii As Integer
         Dim AAAAA As Integer = 0
 
-        P_Sting = ""
+        P_Sting = "("
         For iii = 0 To P_ListView.Items.Count - 1
             If P_ListView.Items(iii).Checked = True Then
+                P_Sting = P_Sting + IIf(AAAAA <> 0, ",", "") + "'" + P_ListView.Items(iii).SubItems.Item(0).Text.Trim().Replace("'", "''") + "'"
                 AAAAA = 1
             End If
         Next
