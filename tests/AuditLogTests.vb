@@ -5,6 +5,15 @@ Imports SybeLor.LibAlveZo.BusinessLogic
 
 ''' <summary>Part 009's audit logs through the SQL Server stand-in: the old and new voucher rows they are given.</summary>
 Public Class AuditLogTests
+    Implements IDisposable
+    ' Dismisses every message box a test makes; a box that the test did not read and clear fails it.
+    Private ReadOnly boxes As New MsgBoxWatcher()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        boxes.Dispose()
+        Assert.Empty(boxes.Texts)
+    End Sub
+
     ''' <summary>Company T9LG with empty logs and one voucher of each kind, read back as the screens read them.</summary>
     Private Shared Function Setup() As BLogic_Com_Function
         Db.UseCompany("T9LG")
@@ -44,14 +53,13 @@ Public Class AuditLogTests
         Dim com = Setup(), log As New BLogic_RCashBank()
         Dim old = com.GetData("T_CASH_MN", "ENT_NO = 1"), edited = old.Copy()
         edited.Rows(0)("REC_AMT") = 650
-        Using boxes As New MsgBoxWatcher()
-            Assert.Equal(1, log.SaveData_ROLL(old, edited, "CASHBANK", "ADMIN", "EDIT"))
-            Assert.Equal(1, log.SaveData_ROLL(com.GetData("T_JV_GST", "ENT_NO = 2"), Nothing, "JVGST", "ADMIN", "DEL"))
-            Assert.Empty(boxes.Texts)
-            ' A voucher table without rows writes nothing and says why.
-            Assert.Equal(0, log.SaveData_ROLL(old.Clone(), Nothing, "CASHBANK", "ADMIN", "DEL"))
-            Assert.Single(boxes.Texts)
-        End Using
+        Assert.Equal(1, log.SaveData_ROLL(old, edited, "CASHBANK", "ADMIN", "EDIT"))
+        Assert.Equal(1, log.SaveData_ROLL(com.GetData("T_JV_GST", "ENT_NO = 2"), Nothing, "JVGST", "ADMIN", "DEL"))
+        Assert.Empty(boxes.Texts)
+        ' A voucher table without rows writes nothing and says why.
+        Assert.Equal(0, log.SaveData_ROLL(old.Clone(), Nothing, "CASHBANK", "ADMIN", "DEL"))
+        Assert.Single(boxes.Texts)
+        boxes.Texts.Clear()
         Assert.Equal(2, Count("R_LOGCASH", "ENTRY_TYPE <> 'DEL'"))
         Assert.Equal("500.00|R|A|R-1|20|10|1234|3|ADMIN|CASHBANK", Logged("R_LOGCASH", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'OLD'", "AMOUNT, PAY_TYPE, ACC_BILL, NCSRAL_NO, AC_CODE, TR_CODE, CHQ_NO, CHQ_CODE, MUSER, BOOK"))
         Assert.Equal("650.00|" & New String("r"c, 50) & "|by cheque", Logged("R_LOGCASH", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'NEW'", "AMOUNT, REMARK_1, REMARK_2"))
@@ -65,10 +73,7 @@ Public Class AuditLogTests
         Dim com = Setup()
         Dim old = com.GetData("I_MILL_CH", "ENT_NO = 3"), edited = old.Copy()
         edited.Rows(0)("ISS_PCS") = 5
-        Using boxes As New MsgBoxWatcher()
-            Assert.Equal(1, New BLogic_RIssue().SaveData_ROLL(old, edited, "MILLISSUE", "ADMIN", "EDIT"))
-            Assert.Empty(boxes.Texts)
-        End Using
+        Assert.Equal(1, New BLogic_RIssue().SaveData_ROLL(old, edited, "MILLISSUE", "ADMIN", "EDIT"))
         Assert.Equal("4.00", Logged("R_LOGISSUE", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'OLD'", "IT_PCS"))
         Assert.Equal("5.00|120.500|30.000|M-3|P-9|10|20|21|5|45.00|6.00|MILLISSUE", Logged("R_LOGISSUE", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'NEW'", "IT_PCS, IT_QTY, IT_KGS, NCCHLN_NO, PU_BILLNO, TR_CODE, AC_CODE, PU_CODE, ITEM_CODE, PU_RATE, JOB_RATE, BOOK"))
     End Sub
@@ -80,11 +85,8 @@ Public Class AuditLogTests
         Dim oldLines = com.GetData("T_SL_ITEM", "ENT_NO = 4"), newLines = oldLines.Copy()
         newMain.Rows(0)("NET_TOT") = 1100
         newLines.Rows(1)("IT_AMOUNT") = 550
-        Using boxes As New MsgBoxWatcher()
-            Assert.Equal(1, New BLogic_RSales().SaveData_ROLL(oldMain, newMain, oldLines, newLines, "SALES", "ADMIN", "EDIT"))
-            Assert.Equal(1, New BLogic_RSales().SaveData_ROLL(oldMain, Nothing, oldLines, Nothing, "SALES", "ADMIN", "DEL"))
-            Assert.Empty(boxes.Texts)
-        End Using
+        Assert.Equal(1, New BLogic_RSales().SaveData_ROLL(oldMain, newMain, oldLines, newLines, "SALES", "ADMIN", "EDIT"))
+        Assert.Equal(1, New BLogic_RSales().SaveData_ROLL(oldMain, Nothing, oldLines, Nothing, "SALES", "ADMIN", "DEL"))
         Assert.Equal("1050.00", Logged("R_LOGMAIN", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'OLD'", "NET_TOT"))
         Assert.Equal("1100.00|S-4|4|2|H|3|90.000|1000.00|SALES", Logged("R_LOGMAIN", "UNQ_ENTNO = 1 AND ENTRY_TYPE = 'NEW'", "NET_TOT, NCBILL_NO, SRAL_NO, TY_CODE, HASTE, TO_PCS, TO_QTY, TAXABLE_AMT, BOOK"))
         Assert.Equal(4, Count("R_LOGDETAIL", "UNQ_ENTNO = 1"))

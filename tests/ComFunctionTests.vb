@@ -5,6 +5,15 @@ Imports SybeLor.LibAlveZo.BusinessLogic
 
 ''' <summary>Part 009's common business functions through the SQL Server stand-in: lists, checks and lookups.</summary>
 Public Class ComFunctionTests
+    Implements IDisposable
+    ' Dismisses every message box a test makes; a box that the test did not read and clear fails it.
+    Private ReadOnly boxes As New MsgBoxWatcher()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        boxes.Dispose()
+        Assert.Empty(boxes.Texts)
+    End Sub
+
     ' A receipt's lines with the receipt's date and book, as a screen hands the adjustment checks their source.
     Private Const CashLines As String = "(SELECT R.*, M.REC_DATE, M.BOOK FROM T_CASH_RPD R JOIN VW_T_CASH_MN M ON M.CO_PATH = R.CO_PATH AND M.ENT_NO = R.ENT_NO) V"
     Private Const AgencyLines As String = "(SELECT R.*, M.REC_DATE, M.SRAL_NO FROM T_AGENCY_CASH_RPD R JOIN T_AGENCY_CASH_MN M ON M.CO_PATH = R.CO_PATH AND M.ENT_NO = R.ENT_NO) V"
@@ -76,20 +85,19 @@ Public Class ComFunctionTests
     <Fact>
     Public Sub DuplicateChecksRefuseEmptyAndUsedValuesOfTheCompany()
         Dim com = Setup(), dup = "Duplicate value not allowed"
-        Using boxes As New MsgBoxWatcher()
-            Assert.False(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "", ""))
-            Assert.False(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "2", "", "NULL", "NUMERIC", "YES", "COLOUR_CODE,COLOUR_NAME"))
-            Assert.True(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 2, "2", "2"))
-            Assert.True(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "4", ""))
-            Assert.False(com.SearchID_MultiColumn("MST_COLOUR", 1, "COLOUR_NAME", "RED", "", "NULL", "YES", "COLOUR_CODE", "Code "))
-            Assert.False(com.SearchID_MultiColumn("MST_COLOUR", 1, "COLOUR_NAME", " ", "", "NULL", "NO"))
-            Assert.True(com.SearchID_MultiColumn("MST_COLOUR", 2, "COLOUR_NAME", "RED", "RED", "NULL", "YES", "COLOUR_CODE"))
-            Assert.False(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "RED", "dark", "", ""))
-            Assert.True(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "RED", "light", "", ""))
-            Assert.True(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 2, "RED", "dark", "RED", "dark"))
-            Assert.False(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "", "dark", "", ""))
-            Assert.Equal({"Empty value not allowed", dup & " BLUE", dup & vbLf & vbLf & Space(8) & "At Code 1", dup, "Empty value not allowed"}, boxes.Texts)
-        End Using
+        Assert.False(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "", ""))
+        Assert.False(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "2", "", "NULL", "NUMERIC", "YES", "COLOUR_CODE,COLOUR_NAME"))
+        Assert.True(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 2, "2", "2"))
+        Assert.True(com.SearchID_One_Column("MST_COLOUR", "COLOUR_CODE", 1, "4", ""))
+        Assert.False(com.SearchID_MultiColumn("MST_COLOUR", 1, "COLOUR_NAME", "RED", "", "NULL", "YES", "COLOUR_CODE", "Code "))
+        Assert.False(com.SearchID_MultiColumn("MST_COLOUR", 1, "COLOUR_NAME", " ", "", "NULL", "NO"))
+        Assert.True(com.SearchID_MultiColumn("MST_COLOUR", 2, "COLOUR_NAME", "RED", "RED", "NULL", "YES", "COLOUR_CODE"))
+        Assert.False(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "RED", "dark", "", ""))
+        Assert.True(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "RED", "light", "", ""))
+        Assert.True(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 2, "RED", "dark", "RED", "dark"))
+        Assert.False(com.SearchID_Two_Column("MST_COLOUR", "COLOUR_NAME", "NOTE1", 1, "", "dark", "", ""))
+        Assert.Equal({"Empty value not allowed", dup & " BLUE", dup & vbLf & vbLf & Space(8) & "At Code 1", dup, "Empty value not allowed"}, boxes.Texts)
+        boxes.Texts.Clear()
     End Sub
 
     <Fact>
@@ -97,23 +105,22 @@ Public Class ComFunctionTests
         Dim com = Setup()
         ' 100 - 10 and 50 received, 30 returned, 20 adjusted in a journal; the old return does not count.
         Assert.Equal(190D, com.GetOs_Amt_ForBook(5, "1SL", "T_SL_RETU"))
-        Using boxes As New MsgBoxWatcher()
-            Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted"))
-            Dim passed = ""
-            Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted", passed))
-            Assert.Equal("Adjusted  Rs. 100.00 | Sral No 7  |  Date. 19/05/2024  | Status. P  |  Book. CASH | Total Day 9 | ", passed)
-            Assert.True(com.SearchID_Cash_Bank(CashLines, "*", 6, "1SL", "N", "Adjusted"))
-            ' The new agency books keep their postings, and so the bill's status, in T_AGENCY_TRANDATA.
-            Dim agency = ""
-            Assert.False(com.SearchID_Agency_Cash_Bank(AgencyLines, "*", 5, "1SL", "N", "Agency", "NEWAGENCY", agency))
-            Assert.Equal("Agency  Rs. 80.00 | Sral No 11  |  Date. 20/05/2024  | Status. C | Total Day 10 | ", agency)
-            Assert.False(com.SearchID_Return_Goods("T_SL_RETU", "net_tot,sral_no,bill_date", 5, "N", "Returned"))
-            Assert.False(com.SearchID_JobWork_Reciept("I_JOB_IT", "sral_no,it_pcs,rec_qty,cp", 8, "Received"))
-            Assert.True(com.SearchID_Mill_Reciept("I_JOB_IT", "sral_no,it_pcs,rec_qty,cp", 9, "Received"))
-            Assert.Equal({"Adjusted  Rs. 100.00 | Sral No 7  |  Date. 19/05/2024  | Status. C  |  Book. CASH | Total Day 9 | ",
-                          "Returned  Rs. 30.00 | Sral No 4  |  Date. 12/05/2024 00:00:00",
-                          "Received  SralNo 3 | RecPcs 12.00  |  RecQty 110.500  | Status. P"}, boxes.Texts)
-        End Using
+        Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted"))
+        Dim passed = ""
+        Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted", passed))
+        Assert.Equal("Adjusted  Rs. 100.00 | Sral No 7  |  Date. 19/05/2024  | Status. P  |  Book. CASH | Total Day 9 | ", passed)
+        Assert.True(com.SearchID_Cash_Bank(CashLines, "*", 6, "1SL", "N", "Adjusted"))
+        ' The new agency books keep their postings, and so the bill's status, in T_AGENCY_TRANDATA.
+        Dim agency = ""
+        Assert.False(com.SearchID_Agency_Cash_Bank(AgencyLines, "*", 5, "1SL", "N", "Agency", "NEWAGENCY", agency))
+        Assert.Equal("Agency  Rs. 80.00 | Sral No 11  |  Date. 20/05/2024  | Status. C | Total Day 10 | ", agency)
+        Assert.False(com.SearchID_Return_Goods("T_SL_RETU", "net_tot,sral_no,bill_date", 5, "N", "Returned"))
+        Assert.False(com.SearchID_JobWork_Reciept("I_JOB_IT", "sral_no,it_pcs,rec_qty,cp", 8, "Received"))
+        Assert.True(com.SearchID_Mill_Reciept("I_JOB_IT", "sral_no,it_pcs,rec_qty,cp", 9, "Received"))
+        Assert.Equal({"Adjusted  Rs. 100.00 | Sral No 7  |  Date. 19/05/2024  | Status. C  |  Book. CASH | Total Day 9 | ",
+                      "Returned  Rs. 30.00 | Sral No 4  |  Date. 12/05/2024 00:00:00",
+                      "Received  SralNo 3 | RecPcs 12.00  |  RecQty 110.500  | Status. P"}, boxes.Texts)
+        boxes.Texts.Clear()
     End Sub
 
     <Fact>

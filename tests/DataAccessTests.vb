@@ -7,6 +7,15 @@ Imports SybeLor.LibAlveZo.BusinessLogic
 
 ''' <summary>Part 009's data access through the SQL Server stand-in: main, setting and new-company databases.</summary>
 Public Class DataAccessTests
+    Implements IDisposable
+    ' Dismisses every message box a test makes; a box that the test did not read and clear fails it.
+    Private ReadOnly boxes As New MsgBoxWatcher()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        boxes.Dispose()
+        Assert.Empty(boxes.Texts)
+    End Sub
+
     ''' <summary>Company T9DA with areas 1-3 (and area 50 of another company) and books 9001-9003 shared by all.</summary>
     Private Shared Function Setup() As BLogic_Com_Function
         Db.UseCompany("T9DA")
@@ -61,10 +70,9 @@ Public Class DataAccessTests
         Assert.Equal({"EAST", "SOUTH"}, Col(com.GetData_ByExecuteNonQuery_ByWhere(Nothing, "SELECT AREA_NAME FROM MST_AREA", "AREA_CODE >= 2"), "AREA_NAME"))
         Assert.Equal({"WEST"}, Col(com.GetData_ByExecuteNonQuery_WithOut_ByWhere(Nothing, "SELECT AREA_NAME FROM MST_AREA WHERE CO_PATH = 'T9ZZ'"), "AREA_NAME"))
         Assert.Equal({"WEST"}, Col(com.GetDataSet("SELECT AREA_NAME FROM MST_AREA WHERE CO_PATH = 'T9ZZ'").Tables(0), "AREA_NAME"))
-        Using boxes As New MsgBoxWatcher()
-            Assert.Null(com.GetDataSet("SELECT * FROM T9_NO_SUCH_TABLE"))
-            Assert.Contains("T9_NO_SUCH_TABLE", Assert.Single(boxes.Texts))
-        End Using
+        Assert.Null(com.GetDataSet("SELECT * FROM T9_NO_SUCH_TABLE"))
+        Assert.Contains("T9_NO_SUCH_TABLE", Assert.Single(boxes.Texts))
+        boxes.Texts.Clear()
     End Sub
 
     <Fact>
@@ -86,37 +94,35 @@ Public Class DataAccessTests
         ' A new row under a code in use is refused: the error is shown and nothing changes.
         Dim dup = com.Get_Schema_Table("MST_AREA")
         dup.Rows.Add("T9DA", 1, "DUPLICATE")
-        Using boxes As New MsgBoxWatcher()
-            com.Set_DataTable_Update("MST_AREA", dup)
-            Assert.Single(boxes.Texts)
-        End Using
+        com.Set_DataTable_Update("MST_AREA", dup)
+        Assert.Single(boxes.Texts)
+        boxes.Texts.Clear()
         Assert.Equal("NORTH", Db.Scalar("SELECT AREA_NAME FROM MST_AREA WHERE CO_PATH = 'T9DA' AND AREA_CODE = 1"))
     End Sub
 
     <Fact>
     Public Sub DeletesDropsAndStatementsReportTheirCounts()
         Dim com = Setup()
-        Using boxes As New MsgBoxWatcher()
-            Assert.Equal(3, com.Execute_Query_Only("UPDATE MST_AREA SET NOTE2 = 'Z' WHERE CO_PATH = 'T9DA'"))
-            Assert.Equal(0, com.Execute_Query_Only("UPDATE T9_NO_SUCH_TABLE SET A = 1"))
-            Assert.Equal({"1", ""}, com.Execute_Query_Only_WithMsgError("DELETE FROM MST_AREA WHERE CO_PATH = 'T9ZZ'"))
-            Dim err = com.Execute_Query_Only_WithMsgError("UPDATE T9_NO_SUCH_TABLE SET A = 1")
-            Assert.Equal("0", err(0))
-            Assert.Contains("T9_NO_SUCH_TABLE", err(1))
-            Assert.Empty(boxes.Texts)
-            Assert.Equal(1, com.DelData("MST_AREA", "AREA_CODE = 3"))
-            ' Nothing deleted is always told, even when no message was asked for.
-            Assert.Equal(0, com.DelData("MST_AREA", "AREA_CODE = 3", False))
-            Assert.Equal(1, com.DelData("MST_AREA", "AREA_CODE = 2", False))
-            Assert.Equal({"Record deleted", "Record not deleted"}, boxes.Texts)
-            Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM MST_AREA WHERE CO_PATH = 'T9DA'")))
-            boxes.Texts.Clear()
-            Db.Execute("CREATE TABLE T9_SCRATCH (A int)")
-            Assert.NotEqual(0, com.Drop_Table("T9_SCRATCH", True))
-            Assert.Equal({"Record deleted"}, boxes.Texts)
-            ' The table is gone, so dropping it again fails and counts 0.
-            Assert.Equal(0, com.Drop_TableQuery("T9_SCRATCH"))
-        End Using
+        Assert.Equal(3, com.Execute_Query_Only("UPDATE MST_AREA SET NOTE2 = 'Z' WHERE CO_PATH = 'T9DA'"))
+        Assert.Equal(0, com.Execute_Query_Only("UPDATE T9_NO_SUCH_TABLE SET A = 1"))
+        Assert.Equal({"1", ""}, com.Execute_Query_Only_WithMsgError("DELETE FROM MST_AREA WHERE CO_PATH = 'T9ZZ'"))
+        Dim err = com.Execute_Query_Only_WithMsgError("UPDATE T9_NO_SUCH_TABLE SET A = 1")
+        Assert.Equal("0", err(0))
+        Assert.Contains("T9_NO_SUCH_TABLE", err(1))
+        Assert.Empty(boxes.Texts)
+        Assert.Equal(1, com.DelData("MST_AREA", "AREA_CODE = 3"))
+        ' Nothing deleted is always told, even when no message was asked for.
+        Assert.Equal(0, com.DelData("MST_AREA", "AREA_CODE = 3", False))
+        Assert.Equal(1, com.DelData("MST_AREA", "AREA_CODE = 2", False))
+        Assert.Equal({"Record deleted", "Record not deleted"}, boxes.Texts)
+        boxes.Texts.Clear()
+        Assert.Equal(1, CInt(Db.Scalar("SELECT COUNT(*) FROM MST_AREA WHERE CO_PATH = 'T9DA'")))
+        Db.Execute("CREATE TABLE T9_SCRATCH (A int)")
+        Assert.NotEqual(0, com.Drop_Table("T9_SCRATCH", True))
+        Assert.Equal({"Record deleted"}, boxes.Texts)
+        boxes.Texts.Clear()
+        ' The table is gone, so dropping it again fails and counts 0.
+        Assert.Equal(0, com.Drop_TableQuery("T9_SCRATCH"))
     End Sub
 
     <Fact>
@@ -149,13 +155,12 @@ Public Class DataAccessTests
         Assert.Equal({"AMOUNT", "PARTY"}, Col(rows, "COL_NAME"))
         Assert.Equal({"AMOUNT"}, Col(com.GetData_ByExecuteNonQuery_Stp_Setting_DataBase_WithOut_ByWhere("SELECT COL_NAME FROM STP_SETTING WHERE FILE_NAME = 'T9_FORM' AND YES_NO = 'N'"), "COL_NAME"))
         Assert.Equal(2, com.GetDataSet_Setting("SELECT * FROM STP_SETTING WHERE FILE_NAME = 'T9_FORM'").Tables(0).Rows.Count)
-        Using boxes As New MsgBoxWatcher()
-            Dim err = com.Execute_Query_Only_WithMsgError_SettingDataBase("UPDATE STP_SETTING SET T9_NO_COLUMN = 1")
-            Assert.Equal("0", err(0))
-            Assert.Contains("T9_NO_COLUMN", err(1))
-            Assert.Equal(0, com.Execute_Query_Only_SettingDataBase("UPDATE STP_SETTING SET T9_NO_COLUMN = 1"))
-            Assert.Contains("T9_NO_COLUMN", Assert.Single(boxes.Texts))
-        End Using
+        Dim err = com.Execute_Query_Only_WithMsgError_SettingDataBase("UPDATE STP_SETTING SET T9_NO_COLUMN = 1")
+        Assert.Equal("0", err(0))
+        Assert.Contains("T9_NO_COLUMN", err(1))
+        Assert.Equal(0, com.Execute_Query_Only_SettingDataBase("UPDATE STP_SETTING SET T9_NO_COLUMN = 1"))
+        Assert.Contains("T9_NO_COLUMN", Assert.Single(boxes.Texts))
+        boxes.Texts.Clear()
 
         Dim amount As DataRow = rows.Rows(0), party As DataRow = rows.Rows(1)
         Dim txtParty As New TextBox(), lblParty As New Label(), txtAmount As New TextBox(), lblAmount As New Label()
@@ -191,17 +196,16 @@ Public Class DataAccessTests
         Assert.Equal({"BANK BOOK", "CASH BOOK", "SALES BOOK"}, Col(cw.GetData_ByColumn_Without_CoPath("MST_BOOK_MN", "BOOK_CODE,BOOK_NAME", "BOOK_NAME", q), "BOOK_NAME"))
         Assert.Equal(9003, cw.GetLastRecord_Without_Copath_Query("MST_BOOK_MN", "BOOK_CODE", q))
         Assert.Equal({"CASH BOOK"}, Col(New DataAccess_Without_Copath().GetRecordsByKeyValue_Without_CoPath("MST_BOOK_MN", "BOOK_CODE", "9002"), "BOOK_NAME"))
-        Using boxes As New MsgBoxWatcher()
-            Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, " ", ""))
-            Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, "9002", ""))
-            Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 2, "9002", "9002"))
-            Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, "9004", ""))
-            Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_NAME", 1, "CASH BOOK", "", q, "TEXT"))
-            Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_NAME", 2, "CASH BOOK", "CASH BOOK", q, "TEXT"))
-            Assert.Equal(1, cw.DelData_Without_CoPath("MST_BOOK_MN", "BOOK_CODE = 9003"))
-            Assert.Equal(0, cw.DelData_Without_CoPath_And_NoMsg("MST_BOOK_MN", "BOOK_CODE = 9003", False))
-            Assert.Equal({"Empty value not allowed", "Duplicate value not allowed", "Duplicate value not allowed", "Record deleted"}, boxes.Texts)
-        End Using
+        Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, " ", ""))
+        Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, "9002", ""))
+        Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 2, "9002", "9002"))
+        Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_CODE", 1, "9004", ""))
+        Assert.False(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_NAME", 1, "CASH BOOK", "", q, "TEXT"))
+        Assert.True(cw.SearchID_Without_Copath_One_Column("MST_BOOK_MN", "BOOK_NAME", 2, "CASH BOOK", "CASH BOOK", q, "TEXT"))
+        Assert.Equal(1, cw.DelData_Without_CoPath("MST_BOOK_MN", "BOOK_CODE = 9003"))
+        Assert.Equal(0, cw.DelData_Without_CoPath_And_NoMsg("MST_BOOK_MN", "BOOK_CODE = 9003", False))
+        Assert.Equal({"Empty value not allowed", "Duplicate value not allowed", "Duplicate value not allowed", "Record deleted"}, boxes.Texts)
+        boxes.Texts.Clear()
         Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM MST_BOOK_MN WHERE " & q)))
     End Sub
 
