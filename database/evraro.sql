@@ -420,10 +420,12 @@ CREATE TABLE MST_VEHICLE (
   PRIMARY KEY (CO_PATH, MST_CODE)
 );
 
+-- An edit logs its OLD and NEW rows under one UNQ_ENTNO, so ENTRY_TYPE is part of each log's key.
 CREATE TABLE R_LOGCASH (
   CO_PATH varchar(100) NOT NULL, UNQ_ENTNO int NOT NULL, ACC_BILL varchar(10), AC_CODE int,
-  AMOUNT numeric(18,2), BOOK varchar(50), CHQ_CODE int, CHQ_NO varchar(50), ENTRY_TYPE varchar(50) NOT NULL,
-  ENT_NO int, MDATE datetime, MUSER varchar(50), NCSRAL_NO varchar(50), PAY_TYPE varchar(50),
+  AMOUNT numeric(18,2), BOOK varchar(50), CHQ_CODE int, CHQ_NO varchar(50),
+  ENTRY_TYPE varchar(50) NOT NULL, ENT_NO int, MDATE datetime, MUSER varchar(50),
+  NCSRAL_NO varchar(50), PAY_TYPE varchar(50),
   REMARK_1 varchar(250), REMARK_2 varchar(250), TR_CODE int, VOU_DATE datetime,
   PRIMARY KEY (CO_PATH, UNQ_ENTNO, ENTRY_TYPE)
 );
@@ -441,7 +443,8 @@ CREATE TABLE R_LOGDETAIL (
 
 CREATE TABLE R_LOGISSUE (
   CO_PATH varchar(100) NOT NULL, UNQ_ENTNO int NOT NULL, AC_CODE int, BOOK varchar(50),
-  CHLN_DATE datetime, ENTRY_TYPE varchar(50) NOT NULL, ENT_NO int, ITEM_CODE int, IT_KGS numeric(18,3),
+  CHLN_DATE datetime, ENTRY_TYPE varchar(50) NOT NULL, ENT_NO int, ITEM_CODE int,
+  IT_KGS numeric(18,3),
   IT_PCS numeric(18,2), IT_QTY numeric(18,3), JOB_RATE numeric(18,2), MDATE datetime,
   MUSER varchar(50), NCCHLN_NO varchar(50), PU_BILLNO varchar(50), PU_CODE int,
   PU_RATE numeric(18,2), TR_CODE int,
@@ -450,7 +453,8 @@ CREATE TABLE R_LOGISSUE (
 
 CREATE TABLE R_LOGMAIN (
   CO_PATH varchar(100) NOT NULL, UNQ_ENTNO int NOT NULL, AC_CODE int, BILL_DATE datetime,
-  BOOK varchar(50), BR_CODE int, CGST_AMT numeric(18,2), DL_CODE int, ENTRY_TYPE varchar(50) NOT NULL,
+  BOOK varchar(50), BR_CODE int, CGST_AMT numeric(18,2), DL_CODE int,
+  ENTRY_TYPE varchar(50) NOT NULL,
   ENT_NO int, HASTE varchar(10), IGST_AMT numeric(18,2), LR_NO varchar(50), MDATE datetime,
   MUSER varchar(50), NCBILL_NO varchar(50), NCCHLN_NO varchar(50), NET_TOT numeric(18,2),
   SGST_AMT numeric(18,2), SRAL_NO int, ST_CODE int, TAXABLE_AMT numeric(18,2),
