@@ -587,5 +587,47 @@ namespace A {
                 this.D = this.B + value;
             }
         }
+
+        // Readable names of the same rectangle (DisplayObject).
+        public int Width => this.TB;
+        public int Height => this.UB;
+        public Size Size => this.SB;
+        public bool IsValid => this.J;
+        public bool IsEmpty => this.I;
+        public EJ Location => this.NB;
+
+        // Readable names of the same rectangle (Rect).
+        public bool HasSize => this.J;
+        public int Left => this.IB;
+        public int Top => this.KB;
+        public int Right => this.LB;
+        public int Bottom => this.MB;
+        public static Rectangle Convert(DJ rect) => rect;
+        public static DJ Convert(Rectangle rect) => rect;
+        public static DJ Empty => K;
+        public void Deflate(int amount) => this.Q(amount);
+        public void Deflate(int left, int top, int right, int bottom) => this.Q(left, top, right, bottom);
+        public static Rectangle ToRectangle(DJ rect) => rect;
+        public static DJ CreateDisplayObject(Rectangle rect) => rect;
+
+        // Conversions and tests as the skins call them.
+        public static DJ H(Rectangle rect) {
+            return rect;
+        }
+
+        public static Rectangle H(DJ rect) {
+            return rect;
+        }
+
+        public static DJ H(Size size) {
+            return new DJ(size);
+        }
+
+        /// <summary>
+        /// True when the two rectangles overlap; rectangles that only touch do not.
+        /// </summary>
+        public static bool F(DJ first, DJ second) {
+            return first.A < second.C && second.A < first.C && first.B < second.D && second.B < first.D;
+        }
     }
 }
