@@ -28,9 +28,7 @@ Public Class SalesVoucherTests
     ''' two rows of this company.
     ''' </summary>
     Private Function NewBill(Of T As New)(ByRef grid As Js1_DataGridView) As T
-        Using New MsgBoxWatcher()
-            Db.UseCompany("T12")
-        End Using
+        Db.UseCompany("T12")
         Try
             Db.Execute("CREATE TABLE T12_DT (CO_PATH varchar(100), SR_NO int, NO_SR int, QTY numeric(18,3), REMARK_1 varchar(50), " &
                        "ITEM_CODE int, IT_CUT numeric(18,2), IT_DT_PCS numeric(18,2), IT_DT_NETQTY numeric(18,3), WEIGHT numeric(18,3), " &
