@@ -150,11 +150,9 @@ Public Class EltaNexDbTests
         Assert.Empty(Boxes.Texts)
     End Sub
 
-    ''' <summary>The rows a combo is bound to, in the table its "table.column" member names: Mono's ComboBox does not follow
-    ''' such a member into the DataSet (it lists the DataSet itself), so the rows are read where the code binds them.</summary>
-    Private Shared Function Bound(cbo As ComboBox) As String()
-        Dim member = cbo.DisplayMember.Split("."c)
-        Return DirectCast(cbo.DataSource, DataSet).Tables(member(0)).Rows.Cast(Of DataRow).Select(Function(r) r(member(1)).ToString()).ToArray()
+    ''' <summary>The items as the combo shows them.</summary>
+    Private Shared Function Shown(cbo As ComboBox) As String()
+        Return cbo.Items.Cast(Of Object).Select(Function(i) cbo.GetItemText(i)).ToArray()
     End Function
 
     <Fact>
@@ -163,11 +161,13 @@ Public Class EltaNexDbTests
         Using f = ShowForm(areas, transports)
             FillCboBox("SELECT AREA_CODE, AREA_NAME FROM MST_AREA WHERE CO_PATH = 'T8' ORDER BY AREA_NAME", "AREA", "AREA_NAME", "AREA_CODE",
                        areas, Nothing, Nothing, New SqlConnection(All_sSQL_Strg))
-            Assert.Equal({"EAST", "NORTH", "SOUTH"}, Bound(areas))
-            Assert.Equal("AREA.AREA_CODE", areas.ValueMember)
+            Assert.Equal({"EAST", "NORTH", "SOUTH"}, Shown(areas))
+            areas.SelectedIndex = 1
+            Assert.Equal("NORTH", areas.Text)
+            Assert.Equal(1, CInt(areas.SelectedValue))
             FindCboBox(transports, "SELECT TRNS_CODE, TRNS_NAME FROM MST_TR_PORT WHERE CO_PATH = 'T8' ORDER BY TRNS_NAME", "TRNS", "TRNS_NAME", "TRNS_CODE")
             Assert.True(transports.Visible)
-            Assert.Equal({"PATEL ROADWAYS", "VRL LOGISTICS"}, Bound(transports))
+            Assert.Equal({"PATEL ROADWAYS", "VRL LOGISTICS"}, Shown(transports))
         End Using
     End Sub
 

@@ -86,6 +86,18 @@ Public Class JsDataGridViewTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TypingOverAFilledCellReplacesItsText()
+        Dim g = TwoByTwo(New DataGridView(), New NoEnterColumn(), New NoEnterColumn())
+        g(0, 0).Value = "RAYON"
+        Using f = ShowForm(g)
+            Focus(g)
+            Type(f, "SILK")
+            Press(f, Keys.Enter)
+            Assert.Equal("SILK", g(0, 0).Value)
+        End Using
+    End Sub
+
     Private Class OwnCell
         Inherits NoEnterCell
     End Class

@@ -28,10 +28,13 @@ Public Class JsRadioButtonTests
             Assert.Equal(Color.Blue, checkedOne.BackColor)
             Assert.Equal(Color.White, checkedOne.ForeColor)
             Focus(uncheckedOne)
-            uncheckedOne.Checked = False
             Focus(sink)
             Assert.Equal(Color.White, uncheckedOne.BackColor)
             Assert.Equal(Color.Black, uncheckedOne.ForeColor)
+            ' Checking the other button of the group gives the one that lost its check the unchecked look.
+            uncheckedOne.Checked = True
+            Assert.Equal({Color.White, Color.Black, Color.Blue, Color.White},
+                         {checkedOne.BackColor, checkedOne.ForeColor, uncheckedOne.BackColor, uncheckedOne.ForeColor})
         End Using
     End Sub
 End Class

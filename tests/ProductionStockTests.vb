@@ -195,12 +195,13 @@ Public Class ProductionStockTests
         Dim b As New BLogic_I_Job_Issue(), n = NextNo("I_JOB_ISSUE")
         Dim o As New Obj_I_Job_Issue With {.T_TR_CODE = 11001, .T_CHLN_NO = 7, .T_NCCHLN_NO = "JW", .T_CHLN_DATE = "15/04/2024", .T_AC_CODE = 11002, .T_HSN_CODE = "5407"}
         Assert.Equal(1, b.SaveDataObj(o, Grid(JobIssueCols, "col_srno=1;Col_cchlnNo=1;col_item_cd=11010;col_pcs=10;col_qty=50;col_rem1=FIRST",
-                                                          "col_srno=2;Col_cchlnNo=2;col_item_cd=11011;col_pcs=6;col_qty=30;col_rem1=SECOND"),
+                                                          "col_srno=2;Col_cchlnNo=2;col_item_cd=11011;col_pcs=6;col_qty=30;col_rem1=SECOND;col_kgs=6;col_r_pcs=6;col_r_qty=30;col_r_kgs=4"),
                                       1, 0, JobPieces("1,1,25,2,A", "1,2,25,3,B", "2,1,30,4,C"), "MULTI"))
         Dim got = b.GetDataObj("VW_I_JOB_ISSUE", "ENT_NO = " & n)
         Assert.Equal(New Object() {7, "15/04/2024 00:00:00", 11002, "5407", "FIRST"}, {got.T_CHLN_NO, got.T_CHLN_DATE, got.T_AC_CODE, got.T_HSN_CODE, got.T_REMARK_1})
         Assert.Equal("1,1,JW1,JW1,11010;2,2,JW2,JW2,11011", Rows("I_JOB_ISSUE", "NO_SR, CCHLN_NO, NCCHLN_NO, LOT_NO, ITEM_CODE", "ENT_NO = @p1 ORDER BY NO_SR", n))
         Assert.Equal("1,1,A;1,2,B;2,1,C", Rows("I_JOB_DT", "SR_NO, NO_SR, REMARK_1", "ENT_NO = @p1 ORDER BY SR_NO, NO_SR", n))
+        Assert.Equal("4.000,2.000,P", Rows("I_JOB_ISSUE", "REC_KGS, BAL_KGS, PENDING", "ENT_NO = @p1 AND NO_SR = 2", n))
         got.T_REMARK_2 = "EDITED"
         Assert.Equal(1, b.SaveDataObj(got, Grid(JobIssueCols, "col_srno=1;Col_cchlnNo=1;col_item_cd=11010;col_pcs=10;col_qty=50"), 2, 0, JobPieces("1,1,50,5,D"), "MULTI"))
         Assert.Equal("1,EDITED", Rows("I_JOB_ISSUE", "NO_SR, REMARK_2", "ENT_NO = @p1", n))

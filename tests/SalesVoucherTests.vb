@@ -183,12 +183,15 @@ Public Class SalesVoucherTests
         Dim grid As Js1_DataGridView = Nothing
         Dim bill = NewBill(Of Obj_T_Sales)(grid)
         bill.T_TDS_AMT = 150
+        bill.T_TCS_AMT = 15.75
+        bill.T_NET_TOT = 15765.75
         Dim logic As New BLogic_T_Sales_Emb()
         Using boxes As New MsgBoxWatcher()
             Assert.Equal(1, logic.SaveData_ROLL(bill, grid, Nothing, 1, TdsAc))
             Dim ent = bill.T_ENT_NO + 1
             Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_SL_ITEM WHERE CO_PATH = 'T12' AND ENT_NO = @p0", ent))
-            Assert.EndsWith("; 27 12067 150 0; 28 12001 0 150", Ledger("1SL", ent))
+            Assert.EndsWith("; 25 69 0 15.75; 27 12067 150 0; 28 12001 0 150", Ledger("1SL", ent))
+            Assert.Equal(0D, CDec(Db.Scalar("SELECT SUM(DR_AMOUNT - CR_AMOUNT) FROM T_TRANDATA WHERE CO_PATH = 'T12' AND SP_TYPE = '1SL' AND ENT_NO = @p0", ent)))
             Assert.Equal(2, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = 'T12' AND SP_TYPE = '1SL' AND ENT_NO = @p0 AND CBJ = 'PU' AND PEND = 'C'", ent))
             Dim saved = logic.GetDataObj("VW_T_SALES", "ENT_NO = " & ent)
             Assert.Equal(290D, saved.T_TO_QTY1)
@@ -196,7 +199,7 @@ Public Class SalesVoucherTests
             saved.T_MODIFY_TIME = "11/05/2024"
             Assert.Equal(1, logic.SaveData_ROLL(saved, grid, Nothing, 2, TdsAc))
             Assert.Equal(290D, logic.GetDataObj("VW_T_SALES", "ENT_NO = " & ent).T_TO_QTY1)
-            Assert.EndsWith("; 16 12002 375 0", Ledger("1SL", ent))
+            Assert.EndsWith("; 16 12002 375 0; 25 69 0 15.75", Ledger("1SL", ent))
             Assert.Equal(1, logic.DataDelete_ROLL(ent, grid))
             Assert.Null(logic.GetDataObj("VW_T_SALES", "ENT_NO = " & ent))
             Assert.Equal("", Ledger("1SL", ent))

@@ -59,6 +59,7 @@ Friend Class NoEnterEditingControl
     End Function
 
     Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements IDataGridViewEditingControl.PrepareEditingControlForEdit
+        If selectAll Then Me.SelectAll() Else Me.SelectionStart = Me.Text.Length
     End Sub
 
     ''' <summary>

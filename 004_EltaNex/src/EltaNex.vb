@@ -352,8 +352,8 @@ Public Class EltaNex
         Pub_Acc_Dt_Adp = New SqlDataAdapter(xqry, Evraro_cn)
         Pub_Acc_Dt_Set = New DataSet
         Pub_Acc_Dt_Adp.Fill(Pub_Acc_Dt_Set, xtblname)
-        xcbo.DataSource = Pub_Acc_Dt_Set
-        xcbo.DisplayMember = xtblname & "." & xname
+        xcbo.DataSource = Pub_Acc_Dt_Set.Tables(xtblname)
+        xcbo.DisplayMember = xname
         Call Js_Clos_Cn(Evraro_cn)
     End Sub
 
@@ -453,9 +453,9 @@ Public Class EltaNex
         xadp = New SqlDataAdapter(s_tbl, con)
         xds_ac = New DataSet
         xadp.Fill(xds_ac, tbl_nm)
-        cbo.DataSource = xds_ac
-        cbo.DisplayMember = tbl_nm & "." & m_fldname
-        cbo.ValueMember = tbl_nm & "." & m_UniqueFld
+        cbo.DataSource = xds_ac.Tables(tbl_nm)
+        cbo.DisplayMember = m_fldname
+        cbo.ValueMember = m_UniqueFld
         xadp.Dispose()
         Call Js_Clos_Cn(con)
     End Sub

@@ -12,8 +12,8 @@ Private Sub Js1_RadioButton_KeyPress(ByVal sender As System.Object, ByVal e As S
         e.KeyChar = UCase(e.KeyChar)
     End Sub
     Private Sub Js1_RadioButton_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.CheckedChanged
-        BackColor = Color.Blue
-        ForeColor = Color.White
+        BackColor = If(Checked, Color.Blue, Color.White)
+        ForeColor = If(Checked, Color.White, Color.Black)
 
     End Sub
     

@@ -202,10 +202,8 @@ Public Class BLogic_I_Job_Issue
                     Dr_I_Job_Issue_Detail("REMARK_B") = P_Dgv1.Item("col_remB", loopCtr).Value
                     Dr_I_Job_Issue_Detail("ISS_KGS") = Val(P_Dgv1.Item("col_kgs", loopCtr).Value)
 
-                    ' Kgs are saved as wholly unreceived (REC_KGS 0, BAL_KGS = issued kgs), though
-                    ' the pending check below reads col_r_kgs.
-                    Dr_I_Job_Issue_Detail("REC_KGS") = 0R
-                    Dr_I_Job_Issue_Detail("BAL_KGS") = Val(P_Dgv1.Item("col_kgs", loopCtr).Value)
+                    Dr_I_Job_Issue_Detail("REC_KGS") = Val(P_Dgv1.Item("col_r_kgs", loopCtr).Value)
+                    Dr_I_Job_Issue_Detail("BAL_KGS") = Val(P_Dgv1.Item("col_kgs", loopCtr).Value) - Val(P_Dgv1.Item("col_r_kgs", loopCtr).Value)
                     Dr_I_Job_Issue_Detail("XX_ENTNO") = 0
                     Dr_I_Job_Issue_Detail("DGV_REMARK_4") = P_Dgv1.Item("col_Dgv_rem4", loopCtr).Value.ToString
                     ' These per-row values replace the header REF_NO and InwardLinkNo set above.

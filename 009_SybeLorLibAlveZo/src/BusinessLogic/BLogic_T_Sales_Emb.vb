@@ -515,14 +515,14 @@ Public Class BLogic_T_Sales_Emb
                 Dr_TranData("ent_no") = EntNo                                   'ent_no ,
                 Dr_TranData("ent_date") = objAddress.T_BILL_DATE
                 Dr_TranData("tr_type") = TABLE_TRTYPE                           'tr_type ,
-                ' This row mirrors row 0: the codes are swapped and the net total moves to the
-                ' credit side.
+                ' This row mirrors row 0: the codes are swapped and the net total less TCS (credited
+                ' in row 25) moves to the credit side.
                 Dr_TranData("sr_no") = 1                                         'sr_no ,
                 Dr_TranData("ncbill_no") = objAddress.T_NCBILL_NO                   'ncbill_no ,
                 Dr_TranData("tr_code") = objAddress.T_AC_CODE                   'tr_code ,
                 Dr_TranData("ac_code") = objAddress.T_TR_CODE                   'ac_code ,
                 Dr_TranData("dr_amount") = 0     'dr_amount ,
-                Dr_TranData("cr_amount") = objAddress.T_NET_TOT     'cr_amount ,
+                Dr_TranData("cr_amount") = objAddress.T_NET_TOT - v_TcsAmt     'cr_amount ,
 
                 Dr_TranData("remark_1") = objAddress.T_REMARK_1                   'remark_1 ,
                 Dr_TranData("remark_2") = ""                   'remark_2 ,
