@@ -1,4 +1,3 @@
-using System;
 using System.Collections;
 using System.Windows.Forms;
 using TelsaNex.AquaSkin;
@@ -8,9 +7,9 @@ namespace A
     /// <summary>
     /// The skin manager that WindowHookManager calls for each window: it builds the window's skin
     /// through the factories, hands it the loaded skin's painter (GJ), and keeps the skins it made
-    /// until their windows go.
+    /// until their windows go. WindowHookManager maps each of these skins too and disposes them.
     /// </summary>
-    internal sealed class SkinManager : U, IDisposable
+    internal sealed class SkinManager : U
     {
         private HF painter;
 
@@ -89,16 +88,6 @@ namespace A
                 this.skins.Add(skin);
             }
             return skin;
-        }
-
-        public void Dispose()
-        {
-            foreach (K skin in this.skins)
-            {
-                skin.Dispose();
-            }
-            this.skins.Clear();
-            this.painter = null;
         }
     }
 }

@@ -64,8 +64,8 @@ public sealed class AquaSkinComponent : Component
     {
         if (disposing && this.hook != null)
         {
+            // The hook's map disposes every skin the manager made.
             this.hook.Dispose();
-            this.skinManager.Dispose();
             this.painter.Dispose();
             this.canvas.Dispose();
             this.skin.Dispose();
