@@ -116,7 +116,7 @@ internal sealed class MN : MH, IF
 	public DJ GD => bounds;
 
 	/// <summary>
-	/// Shown only when enabled; when not forced visible, a minimum or maximum of zero hides it.
+	/// Shown only when enabled; when not forced visible, a minimum and maximum both zero hides it.
 	/// </summary>
 	public bool NE
 	{
@@ -126,11 +126,11 @@ internal sealed class MN : MH, IF
 			{
 				if (!alwaysVisible)
 				{
-					if (minimum != 0)
+					if (minimum == 0)
 					{
 						return maximum != 0;
 					}
-					return false;
+					return true;
 				}
 				return true;
 			}
