@@ -224,9 +224,9 @@ namespace A
 			if (!this.trackingMouseLeave)
 			{
 				CD.IC trackEvent=default(CD.IC);
-				// This is a TRACKMOUSEEVENT sized 16 bytes with TME_LEAVE (2). It is requested
+				// This is a TRACKMOUSEEVENT, sized for the process, with TME_LEAVE (2). It is requested
 				// once, and WM_MOUSELEAVE (675) clears the flag so tracking is set up again.
-				trackEvent.A=16u;
+				trackEvent.A=(uint)Marshal.SizeOf(typeof(CD.IC));
 				trackEvent.fp=message.A;
 				trackEvent.B=2u;
 				trackEvent.C=0u;

@@ -235,12 +235,12 @@ namespace A
 					mouseState |= LG.C;
 				}
 			}
-			// TrackMouseEvent takes a 16-byte struct with flag 2 (leave). It fires only once, so
+			// TrackMouseEvent takes a struct sized for the process with flag 2 (leave). It fires only once, so
 			// OnMouseLeave clears the flag to re-arm it.
 			if (!isTrackingLeave)
 			{
 				CD.IC trackEvent = default(CD.IC);
-				trackEvent.A = 16u;
+				trackEvent.A = (uint)System.Runtime.InteropServices.Marshal.SizeOf(typeof(CD.IC));
 				trackEvent.fp = m.A;
 				trackEvent.B = 2u;
 				trackEvent.C = 0u;

@@ -175,8 +175,8 @@ namespace AquaSkin {
 			if(!tracking) {
 				CD.IC track;
 				track = new CD.IC();
-				// 16 is the size in bytes of TRACKMOUSEEVENT on a 32-bit process.
-				track.A = 16u;
+				// The size in bytes of TRACKMOUSEEVENT, which differs between 32-bit and 64-bit processes.
+				track.A = (uint)Marshal.SizeOf(typeof(CD.IC));
 				track.fp = msg.A; 
 				track.B = TME_LEAVE;
 				track.C = 0u;
