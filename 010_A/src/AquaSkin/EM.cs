@@ -84,9 +84,9 @@ namespace AquaSkin {
 					msg.Result = renderer.BC.H;
 				} else if(color_bk.FB) {
 					CD.P(wparam, ((D)renderer).JB(color_bk.GB).Z);
-					// A read-only box with a system background colour still uses the skin's BC
-					// brush, not the mapped KB brush.
-					msg.Result = renderer.BC.H;
+					// A read-only box with a system background colour uses the mapped KB brush,
+					// matching the background colour set above.
+					msg.Result = ((D)renderer).KB(color_bk.GB).H;
 				} else {
 					CD.P(wparam, color_bk.Z);
 					msg.Result = DQ(color_bk).H;
