@@ -138,7 +138,7 @@ namespace A {
             // the flag stops it being requested on every move.
             if (!this.trackingMouse) {
                 CD.IC trackEvent = default(CD.IC);
-                trackEvent.A = 0x10;
+                trackEvent.A = (uint)Marshal.SizeOf(typeof(CD.IC));
                 trackEvent.fp = m.A;
                 trackEvent.B = 0x2;
                 trackEvent.C = 0;
