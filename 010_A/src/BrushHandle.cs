@@ -39,7 +39,7 @@ namespace A
 
 		public object Clone()
 		{
-			// Unlike FontHandle, each copy gets its own native brush built from the color, so
+			// Unlike FontHandle, each copy gets its own native brush built from the same source, so
 			// copies are released independently.
 			return new BrushHandle( this );
 		}		
@@ -88,6 +88,8 @@ namespace A
 		{
 			// System-colour brushes keep TI.N as their color; only the handle reflects sysCol.
 			this.color = TI.N;
+			this.sysCol = sysCol;
+			this.isSysCol = true;
 			this.handle = EG.F( sysCol.FB );
 		}
 
@@ -96,7 +98,12 @@ namespace A
 		private BrushHandle( BrushHandle source )
 		{
 			this.color = source.color;
-			this.handle = EG.G( this.color.Z );
+			this.sysCol = source.sysCol;
+			this.isSysCol = source.isSysCol;
+			if( this.isSysCol )
+				this.handle = EG.F( this.sysCol.FB );
+			else
+				this.handle = EG.G( this.color.Z );
 		}
 
 		~BrushHandle()
@@ -106,6 +113,8 @@ namespace A
 
 		private IntPtr handle;
 		private TI color;
+		private RJ sysCol;
+		private bool isSysCol;
 		private bool disposed;	
 
 		// Short names (GJ), as the renderer and the skins call them.
