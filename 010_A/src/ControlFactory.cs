@@ -349,8 +349,8 @@ namespace A
 
         public static bool IsSupported(Type type)
         {
-            object kind = ControlFactory.GetControlKind(type);
-            return kind != null;
+            BN kind = ControlFactory.GetControlKind(type);
+            return kind != BN.A;
         }
 
 		/// <summary>
