@@ -535,7 +535,7 @@ namespace A
                 menuBack = value.X ? EH.S : value;
                 if (menuBrush != null) menuBrush.Dispose();
                 menuBrush = new GJ(menuBack);
-                // menuLight is derived here only: it is 20% lighter than the menu colour, and IF
+                // menuLight is derived here and in the constructor: it is 20% lighter than the menu colour, and IF
                 // uses it as a fallback. It is never recomputed from any other setter.
                 menuLight = new TI(System.Windows.Forms.ControlPaint.Light(menuBack.V(), 0.2f));
                 // Keeps the XL.A drawer in step with the menu colour as well as the CH.P entry.
@@ -841,6 +841,7 @@ namespace A
             toolCaptionHeight = DefaultToolCaptionHeight;
             vScrollWidth = DefaultScrollWidth;
             panelHeight = DefaultPanelHeight;
+            radioWidth = DefaultRadioWidth;
 
             captionFont = new FJ(System.Drawing.SystemFonts.CaptionFont);
             smallCaptionFont = new FJ(System.Drawing.SystemFonts.SmallCaptionFont);
@@ -893,6 +894,7 @@ namespace A
             // Built eagerly because CD and DD return these brushes directly, with no null check.
             menuBrush = new GJ(menuBack);
             workBorderTintBrush = new GJ(workBorderTint);
+            menuLight = new TI(System.Windows.Forms.ControlPaint.Light(menuBack.V(), 0.2f));
 
             drawerColors = new TI[5];
             drawerColors[0] = menuBack;
