@@ -43,7 +43,7 @@ namespace A
 
 		public object Clone()
 		{
-			// The copy shares the same handle and stock flag rather than creating a new font.
+			// A stock handle is shared; any other handle is copied into a new native font.
 			return new FontHandle( this );
 		}		
 
@@ -87,8 +87,12 @@ namespace A
 
 		private FontHandle( FontHandle source )
 		{
-			this.handle = source.handle;
 			isStock = source.isStock;
+			if( isStock || source.handle == IntPtr.Zero )
+				this.handle = source.handle;
+			else
+				using( System.Drawing.Font obj = System.Drawing.Font.FromHfont( source.handle ) )
+					this.handle = obj.ToHfont();
 		}
 		
 
