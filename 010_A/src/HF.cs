@@ -814,7 +814,7 @@ namespace A {
 			if( this.useDefaultFont && font == null ) {
 				font = FJ.L;
 			}
-			font = MM.N( this.skin.XB.E );
+			font ??= MM.N( this.skin.XB.E );
 			return graphics.TB( text, bounds, font, format );
 		}
 
@@ -1183,12 +1183,14 @@ namespace A {
 				format |= 0x0002;
 			}
 			// This clears the element's margins before drawing the caption, so the text is laid
-			// out across the whole of textBounds. The change stays on the element.
+			// out across the whole of textBounds. The margins are put back after drawing.
+			Margins ownMargins = element.UH;
 			element.UH = Margins.Empty;
 			// Text effects apply only in the active state. Inactive captions are always drawn
 			// plain.
 			bool effects = state == WK.A ? this.textEffects : false;
 			MM.L( graphics, element, textBounds, font, text, format, effects, textColor );
+			element.UH = ownMargins;
 		}
 		DJ WE.XD( FK part, DJ bounds ) {
 			CO element = this.skin.FC.F[ ( int )part ];
