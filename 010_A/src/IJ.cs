@@ -352,8 +352,8 @@ namespace A {
 				if(!this.parts.G("DATETIMEPICKER")) {
 					// DATETIMEPICKER is built from copies of LISTBOX and COMBOBOX.DROPDOWNBUTTON.
 					// Later edits to either copy don't change the source parts.
-					this.parts.F("DATETIMEPICKER", (KD)this.parts["LISTBOX"].Clone());
-					this.parts.F("DATETIMEPICKER.DROPDOWNBUTTON", (KD)this.parts["COMBOBOX.DROPDOWNBUTTON"].Clone());
+					this.parts.F("DATETIMEPICKER", this.parts.G("LISTBOX") ? (KD)this.parts["LISTBOX"].Clone() : new KD());
+					this.parts.F("DATETIMEPICKER.DROPDOWNBUTTON", this.parts.G("COMBOBOX.DROPDOWNBUTTON") ? (KD)this.parts["COMBOBOX.DROPDOWNBUTTON"].Clone() : new KD());
 				}
 
 				//Take care of header/tab item control values.
