@@ -283,8 +283,8 @@ namespace A
 				// Control's fore color was from system color set?
 				if(m_Params.TB == true && m_ForeColor.IsSystemColor == true) {
 
-					// Apply skin based fore color
-					m_Control.ForeColor = m_Params.JB(m_ForeColor.ToKnownColor()).V();
+					// Apply control colors
+					m_Control.ForeColor = m_ForeColor;
 				}
 			}
 			catch {
