@@ -74,12 +74,12 @@ namespace A
 
 
 
-            if (m_oBase.Parent != null)
+            if (m_oBase.Parent != null && m_oBase.Tag == null)
 
             {
 
                 // The control takes over its parent's Tag when it has a parent at construction
-                // time.
+                // time and no Tag of its own.
                 m_oBase.Tag = m_oBase.Parent.Tag;
 
             }
