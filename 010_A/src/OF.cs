@@ -191,12 +191,12 @@ namespace A
 				{
 					this.mouseState = LG.B;
 				}
-				// Requests leave tracking with TrackMouseEvent: 16 is the structure size and flag
-				// 2 asks for mouse-leave, without which hover never clears.
+				// Requests leave tracking with TrackMouseEvent: the structure size matches the process
+				// and flag 2 asks for mouse-leave, without which hover never clears.
 				if (this.mouseTracking == false)
 				{
 					CD.IC trackInfo = default(CD.IC);
-					trackInfo.A = 16u;
+					trackInfo.A = (uint)System.Runtime.InteropServices.Marshal.SizeOf(typeof(CD.IC));
 					trackInfo.fp = m.A;
 					trackInfo.B = 2u;
 					trackInfo.C = 0u;
@@ -299,7 +299,7 @@ namespace A
 		{
 			if (disposing && !this.KJ)
 			{
-				if (this.font != null)
+				if (this.font != null && !object.ReferenceEquals(this.font, global::A.FontHandle.L))
 				{
 					this.font.Dispose();
 				}
