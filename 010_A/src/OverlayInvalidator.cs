@@ -84,6 +84,8 @@ namespace A {
                         // The region covers the outer rectangle minus the inner one, e.g. a frame
                         // band between two nested bounds.
                         region.Exclude(DJ.H(inner));
+                        Point origin = this.control.PointToScreen(Point.Empty);
+                        region.Translate(origin.X, origin.Y);
                         method.Invoke(service, new object[] {
                             region
                         });
