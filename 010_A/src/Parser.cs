@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.IO;
 using System.Windows.Forms;
 
@@ -232,10 +233,10 @@ namespace A
         }
         public static Image ParseImage(string value)
         {
-            using (MemoryStream ms = new MemoryStream(ParseData(value)))
+            MemoryStream ms = new MemoryStream(ParseData(value));
             {
-                // GDI+ requires the source stream to stay open for the image's lifetime, but this
-                // stream is disposed on return.
+                // GDI+ requires the source stream to stay open for the image's lifetime, so this
+                // stream is left open for the image.
                 return Image.FromStream(ms, false, false);
             }
         }
@@ -303,7 +304,7 @@ namespace A
                 }
                 // Any bad size or font name lands in the catch and yields the control default font
                 // instead of an exception.
-                font = new FJ(attrs[0], float.Parse(attrs[1]), style);
+                font = new FJ(attrs[0], float.Parse(attrs[1], CultureInfo.InvariantCulture), style);
             }
             catch
             {
@@ -338,7 +339,7 @@ namespace A
                         }
                     }
                 }
-                font = new Font(attrs[0], float.Parse(attrs[1]), style);
+                font = new Font(attrs[0], float.Parse(attrs[1], CultureInfo.InvariantCulture), style);
             }
             catch
             {
@@ -357,12 +358,12 @@ namespace A
         /// <returns></returns>
         public static string Format(Font value)
         {
-            if (value.Style == FontStyle.Regular)
+            if ((value.Style & (FontStyle.Bold | FontStyle.Italic)) == FontStyle.Regular)
             {
-                // The size is rounded to whole points, so 8.25 comes back as 8 on reparse.
-                return (value.Name + "," + Convert.ToInt32(value.SizeInPoints).ToString());
+                // The size is written in invariant culture, so 8.25 comes back as 8.25 on reparse.
+                return (value.Name + "," + value.SizeInPoints.ToString(CultureInfo.InvariantCulture));
             }
-            return (value.Name + "," + Convert.ToInt32(value.SizeInPoints).ToString() + "," + value.Style);
+            return (value.Name + "," + value.SizeInPoints.ToString(CultureInfo.InvariantCulture) + "," + (value.Style & (FontStyle.Bold | FontStyle.Italic)).ToString().Replace(",", ""));
         }
         #endregion
 
