@@ -904,6 +904,10 @@ namespace A
                 {
                     image = part.TG;
                 }
+                if (image == null)
+                {
+                    return DJ.K;
+                }
                 if (part.IJ == ImageLayout.Horizontal)
                 {
                     int frameWidth = image.CB / part.PF;
