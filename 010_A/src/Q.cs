@@ -57,6 +57,11 @@ namespace A {
 					this.WmMouseLeave(ref m);
 					return;
 
+				// WM_SIZE drops the cached page rectangle so it is worked out again for the new size.
+				case 5:
+					this.displayRect = default(DJ);
+					break;
+
 				case 7:
 					this.WmSetFocus(ref m);
 					return;
@@ -90,6 +95,7 @@ namespace A {
 				bool enabled = CD.yx(m.A);
 				int selectedIndex = this.GetSelectedIndex();
 				int tabCount = this.GetTabCount();
+				Array.Clear(this.tabTextCache, 0, this.tabTextCache.Length);
 				// Unselected tabs are drawn first and the selected tab last, so its larger
 				// rectangle overlaps its neighbours.
 				for (int i = 0; i < tabCount; i++)
@@ -250,8 +256,8 @@ namespace A {
 		}
 
 		/// <summary>
-		/// The adjusted page rectangle is computed once and then cached. Nothing in this class
-		/// clears the cache, so a later resize still returns the first value.
+		/// The adjusted page rectangle is computed once and then cached. WM_SIZE clears the
+		/// cache, so a later resize computes a new value.
 		/// </summary>
 		private DJ GetDisplayRect()
 		{
@@ -294,8 +300,8 @@ namespace A {
 		}
 
 		/// <summary>
-		/// The text is read from the control once per index and then served from the cache. Later
-		/// renames of a tab are not seen.
+		/// The text is read from the control once per index and then served from the cache. The
+		/// cache is cleared at each paint, so later renames of a tab are seen.
 		/// </summary>
 		private string GetTabText(int index)
 		{
