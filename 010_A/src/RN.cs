@@ -153,6 +153,10 @@ namespace A {
 				this.WmLButtonDown(ref m);
 				return;
 
+			case BM_SETSTATE:
+				this.WmSetState(ref m);
+				return;
+
 			default:
 				base.QJ(ref m);
 				return;
