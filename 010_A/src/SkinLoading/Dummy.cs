@@ -429,7 +429,9 @@ namespace SkinLoading {
                 if (bm.po != 32) {
                     bitmap = UQ.A (hBitmap);
                 } else {
-                    bitmap = TQ.A (bm.B, bm.C, bm.B * 4, PixelFormat.Format32bppPArgb, bm.pp);
+                    using (var wrapped = TQ.A (bm.B, bm.C, bm.B * 4, PixelFormat.Format32bppPArgb, bm.pp)) {
+                        bitmap = new Bitmap (wrapped);
+                    }
                     SQ.A (bitmap, RotateFlipType.Rotate180FlipX);
                 }
             }
@@ -544,7 +546,7 @@ namespace SkinLoading {
                             var target = XV.A (YV.A (ZV.A (assembly)), szCache[j]);
                             if (KP.A (target) == false) {
                                 foreach (string name in WV.A (assembly)) {
-                                    if (DP.A (name, szCache[j + 1])) {
+                                    if (DP.A (name, szCache[j])) {
                                         var stream = FR.A (assembly, name);
 
                                         var bytes = MO.A (stream);
