@@ -3254,6 +3254,7 @@ namespace A
 						    y = end;
 						    found = true;
 					    }
+					    address += (long)(stride * 4);
 				    }
 				    if (!found) {
 					    break;
@@ -3275,6 +3276,7 @@ namespace A
 						    y = end;
 						    found = true;
 					    }
+					    address += (long)(stride * 4);
 				    }
 				    if (!found) {
 					    break;
