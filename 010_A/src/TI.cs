@@ -91,7 +91,7 @@ namespace A
 		public bool Y  { get { return this.oKnownColor != 0x49 && colorRef == TI.B; } }
 		public int Z { get { return colorRef; } }
 		public int AB { get { return System.Math.Min(this.EB, System.Math.Min(this.DB, this.CB)); } }
-		public int BB { get { return System.Math.Max(this.EB, System.Math.Min(this.DB, this.CB)); } }
+		public int BB { get { return System.Math.Max(this.EB, System.Math.Max(this.DB, this.CB)); } }
 		public byte CB { get { return (byte) ((colorRef >> TI.K) & 0xff); } }
 		public byte DB { get { return (byte) ((colorRef >> 8) & 0xff); }}
 		public byte EB { get { return (byte) (colorRef & 0xff); } }
