@@ -44,7 +44,7 @@ namespace TelsaNex.VisualStyles.Designer
 			{
 				if (this.states != null)
 				{
-					this.states.Dispose(false);
+					this.states.Dispose(true);
 				}
 				if (this.items != null)
 				{
