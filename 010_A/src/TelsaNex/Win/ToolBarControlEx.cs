@@ -206,11 +206,11 @@ namespace TelsaNex.Win
 
                         for (int i = 0; i < separators.Length; i++)
                         {
-                            // With a transparent toolbar the whole paint rectangle is refilled
-                            // once per separator before the separator is drawn.
+                            // With a transparent toolbar the separator's rectangle is refilled
+                            // before the separator is drawn.
                             if ((m_styleFlags & TBSTYLE_TRANSPARENT) != 0)
                             {
-                                dc.FillRect(rect, m_style.BackgroundBrush);
+                                dc.FillRect(separators[i], m_style.BackgroundBrush);
                             }
                             else
                             {
