@@ -288,6 +288,11 @@ namespace A
                         // release it a second time.
                         hdc = IntPtr.Zero;
                     }
+                    else
+                    {
+                        e.Graphics.ReleaseHdc(hdc);
+                        hdc = IntPtr.Zero;
+                    }
                 }
             }
             catch
