@@ -103,14 +103,14 @@ namespace A
 						{
 							for (int j = 4; j < num; j++)
 							{
-								iLGenerator.Emit(OpCodes.Ldarg_S, j);
+								iLGenerator.Emit(OpCodes.Ldarg_S, (byte) j);
 							}
 						}
 						// Fields marked family-or-assembly get a virtual call, and all others get
 						// a non-virtual call.
 						iLGenerator.Emit(info.IsFamilyOrAssembly ? OpCodes.Callvirt : OpCodes.Call, method);
 						iLGenerator.Emit(OpCodes.Ret);
-						proxy = dynamicMethod.CreateDelegate(type);
+						proxy = dynamicMethod.CreateDelegate(info.FieldType);
 					}
 					info.SetValue(null, proxy);
 				}
