@@ -76,14 +76,14 @@ namespace A
 					{
 						for (int j = 4; j < num; j++)
 						{
-							iLGenerator.Emit(OpCodes.Ldarg_S, j);
+							iLGenerator.Emit(OpCodes.Ldarg_S, (byte) j);
 						}
 					}
 					// Newobj allocates and constructs in one step, and the new object is returned
 					// to the caller.
 					iLGenerator.Emit(OpCodes.Newobj, constructorInfo);
 					iLGenerator.Emit(OpCodes.Ret);
-					field.SetValue(null, method.CreateDelegate(type));
+					field.SetValue(null, method.CreateDelegate(field.FieldType));
 				}
 				catch (Exception)
 				{
