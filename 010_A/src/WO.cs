@@ -79,14 +79,14 @@ namespace A
 					{
 						for (int j = 4; j < num; j++)
 						{
-							iLGenerator.Emit(OpCodes.Ldarg_S, j);
+							iLGenerator.Emit(OpCodes.Ldarg_S, (byte)j);
 						}
 					}
 					// Call is used instead of Newobj, so the constructor initialises the value in
 					// place and no object is allocated.
 					iLGenerator.Emit(OpCodes.Call, constructorInfo);
 					iLGenerator.Emit(OpCodes.Ret);
-					field.SetValue(null, method.CreateDelegate(type));
+					field.SetValue(null, method.CreateDelegate(field.FieldType));
 				}
 				catch (Exception)
 				{
