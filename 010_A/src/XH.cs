@@ -365,9 +365,9 @@ namespace A
 
         public bool NE
         {
-            // The bar counts as visible when enabled and either forced to show or with both
-            // minimum and maximum non-zero.
-            get { return enabled && (alwaysShow || (minimum != 0 && maximum != 0)); }
+            // The bar counts as visible when enabled and either forced to show or with minimum
+            // and maximum not both zero.
+            get { return enabled && (alwaysShow || (minimum != 0 || maximum != 0)); }
         }
     }
 }
