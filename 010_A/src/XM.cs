@@ -127,10 +127,10 @@ namespace A {
 		public static extern System.IntPtr B(System.IntPtr hdc, System.IntPtr graphicsObject);
 
 		/// <summary>
-		/// The EntryPoint names GetObject while the parameter list is a single integer, so what
-		/// this binding calls is not settled by the import itself.
+		/// The EntryPoint names GetStockObject; the single integer selects which stock object
+		/// this binding returns.
 		/// </summary>
-		[DllImport("gdi32.dll", ExactSpelling=true, EntryPoint="GetObject")]
+		[DllImport("gdi32.dll", ExactSpelling=true, EntryPoint="GetStockObject")]
 		[SuppressUnmanagedCodeSecurity]
 		public static extern System.IntPtr A(int index);
 
