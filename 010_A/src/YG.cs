@@ -58,17 +58,17 @@ namespace A {
 
     public bool E {
       get { return (style & WS_DISABLED) != 0; }
-      set { style|= WS_DISABLED; }
+      set { style = value ? style | WS_DISABLED : style & ~WS_DISABLED; }
     }
 
     public bool F {
       get { return (style & WS_HSCROLL) != 0; }
-      set { style|= WS_HSCROLL; }
+      set { style = value ? style | WS_HSCROLL : style & ~WS_HSCROLL; }
     }
 
     public bool G {
       get { return (style & WS_VSCROLL) != 0; }
-      set { style|= WS_VSCROLL; }
+      set { style = value ? style | WS_VSCROLL : style & ~WS_VSCROLL; }
     }
 
     public bool H {
@@ -86,7 +86,7 @@ namespace A {
 
     public bool K {
       get { return (style & WS_VISIBLE) != 0; }
-      set { style|= WS_VISIBLE; }
+      set { style = value ? style | WS_VISIBLE : style & ~WS_VISIBLE; }
     }
 
     public bool L {
