@@ -346,7 +346,7 @@ namespace A
                 CD.IC trackEvent;
 
                 trackEvent = new CD.IC();
-                trackEvent.A = 0x10;
+                trackEvent.A = (uint)Marshal.SizeOf(typeof(CD.IC));
                 trackEvent.fp = m.A;
                 trackEvent.B = 2;                       // TME_LEAVE
                 trackEvent.C = 0;
