@@ -118,8 +118,10 @@ namespace A {
 
     private void WmNcCalcSize(ref Message m) {
       CD.EC parameters = new CD.EC();
-      parameters = (CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
-      Marshal.StructureToPtr(parameters, m.LParam, false);
+      if (m.WParam != IntPtr.Zero) {
+        parameters = (CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
+        Marshal.StructureToPtr(parameters, m.LParam, false);
+      }
       m.Result = (IntPtr)1536;
     }
 
