@@ -20,8 +20,6 @@ namespace SkinTests
             "<Skin Name=\"Test\" Version=\"1.0\">" +
             "<Part Name=\"Button.PushButton\" TextColor=\"200 100 50\" SizingMargins=\"1 2 3 4\" " +
             "BgType=\"borderfill\" ImageCount=\"5\" Transparent=\"True\" MinSize=\"12,34\" />" +
-            "<Part Name=\"ListBox\" />" +
-            "<Part Name=\"ComboBox.DropDownButton\" />" +
             "</Skin>";
 
         private static IJ Read(string skin)
@@ -88,6 +86,12 @@ namespace SkinTests
             Assert.Equal(new Size(7, 8), Parser.ParseSize(Parser.Format(new Size(7, 8))));
             TI colour = Parser.ParseSkinColor(Parser.Format(Parser.ParseSkinColor("9,8,7")));
             Assert.Equal(new byte[] { 9, 8, 7 }, new[] { colour.EB, colour.DB, colour.CB });
+            using (Font font = new Font(FontFamily.GenericSansSerif, 8.25f, FontStyle.Bold | FontStyle.Italic))
+            using (Font back = Parser.ParseFont(Parser.Format(font)))
+            {
+                Assert.Equal(FontStyle.Bold | FontStyle.Italic, back.Style);
+                Assert.Equal(8.25f, back.SizeInPoints);
+            }
         }
     }
 }
