@@ -84,13 +84,12 @@ namespace A
 		}
 		
 
-		public BrushHandle( RJ sysCol )
+		public BrushHandle( RJ pattern )
 		{
-			// System-colour brushes keep TI.N as their color; only the handle reflects sysCol.
+			// Pattern brushes keep TI.N as their color; only the handle reflects the bitmap.
 			this.color = TI.N;
-			this.sysCol = sysCol;
-			this.isSysCol = true;
-			this.handle = EG.F( sysCol.FB );
+			this.pattern = pattern;
+			this.handle = EG.F( pattern.FB );
 		}
 
 		public  static BrushHandle Default = new BrushHandle( TI.R );
@@ -98,10 +97,9 @@ namespace A
 		private BrushHandle( BrushHandle source )
 		{
 			this.color = source.color;
-			this.sysCol = source.sysCol;
-			this.isSysCol = source.isSysCol;
-			if( this.isSysCol )
-				this.handle = EG.F( this.sysCol.FB );
+			this.pattern = source.pattern;
+			if( this.pattern != null )
+				this.handle = EG.F( this.pattern.FB );
 			else
 				this.handle = EG.G( this.color.Z );
 		}
@@ -113,8 +111,7 @@ namespace A
 
 		private IntPtr handle;
 		private TI color;
-		private RJ sysCol;
-		private bool isSysCol;
+		private RJ pattern;
 		private bool disposed;	
 
 		// Short names (GJ), as the renderer and the skins call them.
