@@ -233,12 +233,9 @@ namespace A
         }
         public static Image ParseImage(string value)
         {
-            MemoryStream ms = new MemoryStream(ParseData(value));
-            {
-                // GDI+ requires the source stream to stay open for the image's lifetime, so this
-                // stream is left open for the image.
-                return Image.FromStream(ms, false, false);
-            }
+            // GDI+ requires the source stream to stay open for the image's lifetime, so this
+            // stream is left open for the image.
+            return Image.FromStream(new MemoryStream(ParseData(value)), false, false);
         }
         public static byte[] ToPngBytes(GdiBitmap value)
         {
