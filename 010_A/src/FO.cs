@@ -99,8 +99,7 @@ namespace A
                     break;
                 default:
                     CD.EC p = new CD.EC();
-                    if (m.WParam != IntPtr.Zero) p = (CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
-                    else p.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
+                    p.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
                     DJ r = global::A.J.M(p.A);
                     if (this._control.BorderStyle == BorderStyle.FixedSingle)
                     {
@@ -112,8 +111,7 @@ namespace A
                     }
                     else r.Q(SystemInformation.Border3DSize.Width);
                     p.A = global::A.J.N(r);
-                    if (m.WParam != IntPtr.Zero) Marshal.StructureToPtr(p, m.LParam, false);
-                    else Marshal.StructureToPtr(p.A, m.LParam, false);
+                    Marshal.StructureToPtr(p.A, m.LParam, false);
                     // A non-zero result returned from WM_NCCALCSIZE.
                     m.Result = new IntPtr(0x0600);
                     break;

@@ -106,8 +106,7 @@ namespace A
 		private void OnNcCalcSize(ref a.N m)
 		{
 			CD.EC calcSize = default(CD.EC);
-			if (m.C != System.IntPtr.Zero) calcSize = (CD.EC)System.Runtime.InteropServices.Marshal.PtrToStructure(m.B, typeof(CD.EC));
-			else calcSize.A = (CD.WB)System.Runtime.InteropServices.Marshal.PtrToStructure(m.B, typeof(CD.WB));
+			calcSize.A = (CD.WB)System.Runtime.InteropServices.Marshal.PtrToStructure(m.B, typeof(CD.WB));
 			// Outside a DateTimePicker the client area grows by 2 on one edge. The layout is then
 			// sized from the adjusted rectangle, so the arrows fill the space the themed frame
 			// leaves.
@@ -118,8 +117,7 @@ namespace A
 			layout.DD(new DJ(calcSize.A.C, calcSize.A.D));
 			// The change must be written back before default processing, or Windows keeps the
 			// unadjusted rectangle.
-			if (m.C != System.IntPtr.Zero) System.Runtime.InteropServices.Marshal.StructureToPtr(calcSize, m.B, false);
-			else System.Runtime.InteropServices.Marshal.StructureToPtr(calcSize.A, m.B, false);
+			System.Runtime.InteropServices.Marshal.StructureToPtr(calcSize.A, m.B, false);
 			base.QJ(ref m);
 		}
 

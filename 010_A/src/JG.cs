@@ -44,8 +44,7 @@ namespace A {
       // This is read before PL runs, so the client area comes from the proposed window rectangle,
       // not from what default handling writes back. The client is computed from a zero origin and
       // then shifted by window.HB and window.JB.
-      if (m.WParam != IntPtr.Zero) parameters = (CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
-      else parameters.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
+      parameters.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
       PL(ref m);
       DJ window = J.M(parameters.A);
       DJ size = new DJ(window.TB, window.UB);
@@ -53,8 +52,7 @@ namespace A {
       TK(size, ref client);
       client.U(window.HB, window.JB);
       parameters.A = J.N(client);
-      if (m.WParam != IntPtr.Zero) Marshal.StructureToPtr(parameters, m.LParam, false);
-      else Marshal.StructureToPtr(parameters.A, m.LParam, false);
+      Marshal.StructureToPtr(parameters.A, m.LParam, false);
       m.Result = (IntPtr)1536;
     }
 

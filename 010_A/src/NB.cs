@@ -353,9 +353,6 @@ namespace A {
             const int WVR_REDRAW = 0x0300;
             // On entry the first rectangle holds the proposed window rectangle. It is replaced
             // with the client rectangle that the skin layout computes.
-            if(m.WParam != IntPtr.Zero)
-            calcSize=(CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
-            else
             calcSize.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
             DJ windowRect = global::A.J.M(calcSize.A);
             // The layout works in zero-based window space; the client rectangle is then moved back
@@ -364,9 +361,6 @@ namespace A {
             TK(size, ref client);
             client.U(windowRect.HB, windowRect.JB);
             calcSize.A = global::A.J.N(client);
-            if(m.WParam != IntPtr.Zero)
-            Marshal.StructureToPtr(calcSize, m.LParam, false);
-            else
             Marshal.StructureToPtr(calcSize.A, m.LParam, false);
             // WVR_REDRAW makes the whole window repaint after a resize, so stale skinned edges are
             // not kept.

@@ -302,13 +302,11 @@ internal sealed class ON : L
 			return;
 		}
 		CD.EC sizeParams = default(CD.EC);
-		if (m.WParam != System.IntPtr.Zero) sizeParams = (CD.EC)Marshal.PtrToStructure(m.LParam, typeof(CD.EC));
-		else sizeParams.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
+		sizeParams.A = (CD.WB)Marshal.PtrToStructure(m.LParam, typeof(CD.WB));
 		DJ rect = J.M(sizeParams.A);
 		rect.P(-1, -1);
 		sizeParams.A = J.N(rect);
-		if (m.WParam != System.IntPtr.Zero) Marshal.StructureToPtr((object)sizeParams, m.LParam, false);
-		else Marshal.StructureToPtr((object)sizeParams.A, m.LParam, false);
+		Marshal.StructureToPtr((object)sizeParams.A, m.LParam, false);
 		m.Result = new System.IntPtr(1536);
 	}
 
