@@ -10,7 +10,7 @@ Public Class Js1_DataGridView
         ' The low 16 bits of WParam carry the virtual-key code.
         Dim keyPressed As Keys = CType(msg.WParam.ToInt32() And &HFFFF, Keys)
 
-        If (msg.Msg = WM_KEYDOWN AndAlso keyPressed = Keys.Enter) Then
+        If (msg.Msg = WM_KEYDOWN AndAlso keyPressed = Keys.Enter AndAlso Me.CurrentCell IsNot Nothing) Then
 
             Dim rowIdx As Integer = Me.CurrentCell.RowIndex
             Dim cellIdx As Integer = Me.CurrentCell.ColumnIndex
