@@ -19,11 +19,11 @@ Public Class Class_chek_date
             d1 = Now.Date
             ' A future date inside the range only warns and is still accepted.
             If d.Date > d1.Date Then
-                MsgBox("Check System Date..........Today Date ( " & d1.Date.ToString.Substring(0, 10) & " )")
+                MsgBox("Check System Date..........Today Date ( " & d1.Date.ToShortDateString & " )")
             End If
             Return False
         Else
-            MsgBox("Date x Between :   " & msk_year1.Date.ToString.Substring(0, 10) & "   To   " & msk_year2.Date.ToString.Substring(0, 10))
+            MsgBox("Date x Between :   " & msk_year1.Date.ToShortDateString & "   To   " & msk_year2.Date.ToShortDateString)
             Return True
         End If
 
