@@ -38,7 +38,7 @@ Public Class Js1_MaskDate
     Private Sub evraro_mask_ctrl_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         ' Two leading spaces mean the field was left blank, which is allowed without any
         ' check.
-        If Me.Text.Substring(0, 2) <> Chr(32) & Chr(32) Then
+        If Me.Text.PadRight(2).Substring(0, 2) <> Chr(32) & Chr(32) Then
             If Not IsDate(Me.Text) Then
                 MsgBox("PLz. ..ENTER VALID DATE", MsgBoxStyle.Critical, "INVALID DATE !!")
                 ' Cancelling keeps focus in the box until a valid date is entered.
