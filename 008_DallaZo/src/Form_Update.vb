@@ -52,11 +52,11 @@ Public Class Form_Update
         MsgBox("Invalid Folder Name")
         Exit Sub
       End If
-      ' The prefix is the first two characters of the culture-formatted date, e.g. "07exe" on the
-      ' 7th with a day-first format. The name repeats, and WinRAR's "a" adds to an archive that
-      ' already exists.
-      ExeFile = Now.Date.ToString.Substring(0, 2) + "exe"
-      ReportFile = Now.Date.ToString.Substring(0, 2) + "reports"
+      ' The prefix is the first two characters of the culture-formatted date with any slash removed,
+      ' e.g. "07exe" on the 7th with a day-first format. The name repeats, and WinRAR's "a" adds to
+      ' an archive that already exists.
+      ExeFile = Now.Date.ToString.Substring(0, 2).Replace("/", "") + "exe"
+      ReportFile = Now.Date.ToString.Substring(0, 2).Replace("/", "") + "reports"
 
       MsgBox("winrar a " & ExeFile & " " & DriveName & DriveFolder & "\ExeFiles\Exe\*.*")
 
@@ -79,6 +79,8 @@ Public Class Form_Update
 
     Catch ex As Exception
       MsgBox(ex.Message)
+    Finally
+      btn_Update.Enabled = True
     End Try
 
   End Sub
@@ -95,8 +97,14 @@ Public Class Form_Update
     End If
   End Sub
   Private Sub GetDirectoryInSelectedDrive(ByVal PDrive As String)
-    Dim DirInfo As New System.IO.DirectoryInfo(PDrive)
-    Dim arrinf() As System.IO.DirectoryInfo = DirInfo.GetDirectories()
+    Dim arrinf() As System.IO.DirectoryInfo
+    Try
+      Dim DirInfo As New System.IO.DirectoryInfo(PDrive)
+      arrinf = DirInfo.GetDirectories()
+    Catch ex As Exception
+      MsgBox(ex.Message)
+      Exit Sub
+    End Try
     Dim arrinf1 As System.IO.DirectoryInfo
     Cbo_ApplicationFolder.Items.Clear()
     For Each arrinf1 In arrinf
@@ -123,6 +131,7 @@ Public Class Form_Update
   End Sub
 
   Private Sub GetDirectoryDATA(ByVal PDrive As String, ByVal PFolder As String)
+    Try
     Dim DirInfo As New System.IO.DirectoryInfo(cbo_drive_list.Text + PFolder)
     Dim Str1 As String
     ' Checked means the folder has no ExeFiles subdirectory, so the update is copied straight into
@@ -134,5 +143,8 @@ Public Class Form_Update
       Chk_PenDrive.BackColor = Color.Transparent
       Str1 = d.Name
     Next
+    Catch ex As Exception
+      MsgBox(ex.Message)
+    End Try
   End Sub
 End Class
