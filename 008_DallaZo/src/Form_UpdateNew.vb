@@ -59,6 +59,7 @@ Public Class Form_UpdateNew
             Dim PApp As String = Cbo_ApplicationFolder.Text.Trim
             If PDrive = "" Then
                 MsgBox("Select Drive")
+                btn_Update.Enabled = True
                 Exit Sub
             End If
             Dim ExePath As String = Now.Date.ToString.Substring(0, 2) + "exe"
@@ -78,6 +79,7 @@ Public Class Form_UpdateNew
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            btn_Update.Enabled = True
         End Try
 
     End Sub
@@ -96,9 +98,15 @@ Public Class Form_UpdateNew
 
     Private Sub GetDirectoryInSelectedDrive(ByVal PDrive As String)
         Dim di As New System.IO.DirectoryInfo(PDrive)
-        ' If the drive cannot be read, this throws before the list is cleared, so the old folder
-        ' list stays.
-        Dim aryDi As System.IO.DirectoryInfo() = di.GetDirectories()
+        ' If the drive cannot be read, the error is shown before the list is cleared, so the old
+        ' folder list stays.
+        Dim aryDi As System.IO.DirectoryInfo()
+        Try
+            aryDi = di.GetDirectories()
+        Catch ex As Exception
+            MsgBox(ex.Message.ToString)
+            Exit Sub
+        End Try
         Dim dra As System.IO.DirectoryInfo
         Cbo_ApplicationFolder.Items.Clear()
         For Each dra In aryDi
@@ -139,8 +147,13 @@ Public Class Form_UpdateNew
         ' subfolder.
         Chk_PenDrive.Checked = True
         Chk_PenDrive.BackColor = Color.Yellow
-        ' Throws if the application folder does not exist.
-        Dim aryDi As System.IO.DirectoryInfo() = di.GetDirectories("ExeFiles")
+        ' A missing or unreadable application folder leaves the flag set.
+        Dim aryDi As System.IO.DirectoryInfo()
+        Try
+            aryDi = di.GetDirectories("ExeFiles")
+        Catch ex As Exception
+            Exit Sub
+        End Try
 
         Dim dra As System.IO.DirectoryInfo
         For Each dra In aryDi
