@@ -203,7 +203,7 @@ Namespace BusinessLogic
                 sqlCmd.CommandText = "select * from " & TABLE_NAME_DTL & ""
                 sqlDA = New SqlDataAdapter(sqlCmd)
                 sqlCB = New SqlCommandBuilder(sqlDA)
-                sqlDA.Update(P_Dt_Detail_Table)
+                If P_Dt_Detail_Table IsNot Nothing Then sqlDA.Update(P_Dt_Detail_Table)
 
                 sqlTran.Commit()
             Catch ex As Exception
