@@ -107,6 +107,22 @@ Public Class BLogic_I_Digital_Inward
             ' Every line row and piece detail row below is stamped with this number.
             _Entry_No = RowDetail("Ent_No").ToString
 
+            RowDetail("Co_Path") = EltaNex.EltaNex.ccc_co_path
+            RowDetail("Tr_Code") = objAddress.T_Tr_Code
+            RowDetail("Lot_No") = objAddress.T_Lot_No
+            RowDetail("ChlnNo") = objAddress.T_ChlnNo
+            RowDetail("InwardDate") = objAddress.T_InwardDate
+            RowDetail("Remark1") = objAddress.T_Remark1
+            RowDetail("Remark2") = objAddress.T_Remark2
+            RowDetail("Ac_Code") = objAddress.T_Ac_Code
+            RowDetail("Br_Code") = objAddress.T_Br_Code
+            RowDetail("XX_EntNo") = objAddress.T_XX_EntNo
+            RowDetail("XX_SrNo") = objAddress.T_XX_SrNo
+            RowDetail("LastYear") = objAddress.T_LastYear
+            If RowDetail.RowState = DataRowState.Detached AndAlso P_Multi_Entry <> "MULTI" Then
+                TableDetail.Rows.Add(RowDetail)
+            End If
+
         Catch ex As Exception
 
             MsgBox(ex.Message)
