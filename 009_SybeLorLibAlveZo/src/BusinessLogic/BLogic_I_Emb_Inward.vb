@@ -138,11 +138,13 @@ Namespace BusinessLogic
                         drDetail("XX_SrNo") = objAddress.T_XX_SrNo
                         drDetail("Ac_Code") = objAddress.T_Ac_Code
                         drDetail("Br_Code") = objAddress.T_Br_Code
-                        ' Modify stamps only the MODIFY fields. Create stamps only the CREATED
-                        ' fields.
+                        ' Modify stamps the MODIFY fields and keeps the stored CREATED fields.
+                        ' Create stamps only the CREATED fields.
                         If P_BtnClick = 2 Then
                             drDetail("MODIFY_BY") = objAddress.T_MODIFY_BY
                             drDetail("MODIFY_TIME") = objAddress.T_MODIFY_TIME
+                            drDetail("CREATED_BY") = drMain("CREATED_BY")
+                            drDetail("CREATED_TIME") = drMain("CREATED_TIME")
                         Else
                             drDetail("CREATED_BY") = objAddress.T_CREATED_BY
                             drDetail("CREATED_TIME") = objAddress.T_CREATED_TIME
@@ -164,7 +166,7 @@ Namespace BusinessLogic
                         ' Unit and amount are always stored as 0 by this save.
                         drDetail("Unit_Code") = 0
                         drDetail("JobAmount") = 0
-                        drDetail("Dgv_Remark_4") = P_Dgv1("Col_dgv_rem4", WRow).Value.ToString
+                        drDetail("Dgv_Remark_4") = Convert.ToString(P_Dgv1("Col_dgv_rem4", WRow).Value)
                         drDetail("Status") = P_Dgv1("ColStatus", WRow).Value
                         ' Only 1 marks the line "LAST". Any other value stores an empty string.
                         If P_T_Last_New = 1 Then
