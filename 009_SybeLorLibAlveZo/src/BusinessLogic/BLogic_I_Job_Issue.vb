@@ -331,12 +331,12 @@ Public Class BLogic_I_Job_Issue
         Dim cmdBuild As New SqlCommandBuilder
 
         Dim selCommand As SqlCommand = con.CreateCommand
-        Dim sTran As SqlTransaction
-        con.Open()
-
-        sTran = con.BeginTransaction
+        Dim sTran As SqlTransaction = Nothing
 
         Try
+            con.Open()
+
+            sTran = con.BeginTransaction
 
             selCommand.Transaction = sTran
 
@@ -393,7 +393,9 @@ Public Class BLogic_I_Job_Issue
         Catch ex As Exception
             ' Any failure undoes the deletes as well as the inserts. The caller then sees HasError
             ' and returns 0.
-            sTran.Rollback()
+            If Not sTran Is Nothing Then
+                sTran.Rollback()
+            End If
             p_HasError = True
             MsgBox(ex.Message)
         Finally
