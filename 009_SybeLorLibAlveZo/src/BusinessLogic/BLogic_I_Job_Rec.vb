@@ -177,6 +177,7 @@ Public Class BLogic_I_Job_Rec
 
                 ObjTbl_Dtl.Rows.Add(ObjRow_Dtl)
             Next
+            If ObjTbl_Dtl Is Nothing Then ObjTbl_Dtl = ObjDataAccess.GetSchema(Table_Name_DTL)
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False
@@ -198,12 +199,12 @@ Public Class BLogic_I_Job_Rec
         Dim Objconn As New SqlConnection(ObjConn_Strg)
         Dim ObjAdap As New SqlDataAdapter
         Dim objComBuilder As New SqlCommandBuilder
-        Dim ObjTrans As SqlTransaction
+        Dim ObjTrans As SqlTransaction = Nothing
         Dim objCommand As SqlCommand
         objCommand = Objconn.CreateCommand
-        Objconn.Open()
-        ObjTrans = Objconn.BeginTransaction
         Try
+            Objconn.Open()
+            ObjTrans = Objconn.BeginTransaction
             objCommand.Transaction = ObjTrans
             objCommand.CommandType = CommandType.Text
             objCommand.CommandText = "select * from " & Table_Name & ""
@@ -231,7 +232,7 @@ Public Class BLogic_I_Job_Rec
 
             ObjTrans.Commit()
         Catch ex As Exception
-            ObjTrans.Rollback()
+            If ObjTrans IsNot Nothing Then ObjTrans.Rollback()
             p_HasError = True
             MsgBox(ex.Message)
         Finally
