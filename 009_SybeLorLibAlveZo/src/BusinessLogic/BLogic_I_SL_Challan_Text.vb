@@ -460,10 +460,12 @@ Namespace BusinessLogic
                 End If
 
 
-                cmd.CommandText = "select * from " & TABLE_NAME_DTL & ""
-                oDadotr = New SqlDataAdapter(cmd)
-                OCmdBuildr = New SqlCommandBuilder(oDadotr)
-                oDadotr.Update(P_Dt_Detail_Table)
+                If Not P_Dt_Detail_Table Is Nothing Then
+                    cmd.CommandText = "select * from " & TABLE_NAME_DTL & ""
+                    oDadotr = New SqlDataAdapter(cmd)
+                    OCmdBuildr = New SqlCommandBuilder(oDadotr)
+                    oDadotr.Update(P_Dt_Detail_Table)
+                End If
 
                 If P_BtnClick = 2 Then
                     cmd.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & ccc_co_query & " and ent_no=@ent_no"
