@@ -220,12 +220,11 @@ Namespace BusinessLogic
                 V_CurrentRow("CHLN_NO") = objAddress.T_CHLN_NO
                 V_CurrentRow("CCHLN_NO") = objAddress.T_CCHLN_NO
                 ' ENT_NO 0 means a new challan. It gets the current maximum plus one, so with a
-                ' maximum of 57 the header and every line get 58. After this, objAddress.T_ENT_NO
-                ' holds 57, not 58. Only V_Entno carries the saved number.
+                ' maximum of 57 the header and every line get 58. objAddress.T_ENT_NO takes the
+                ' number only once the save succeeds.
                 If objAddress.T_ENT_NO = 0 Then
-                    objAddress.T_ENT_NO = Obj_DataAccess.GetMaxID(TABLE_NAME, "ENT_NO")
-                    V_CurrentRow("ENT_NO") = objAddress.T_ENT_NO + 1
-                    V_Entno = objAddress.T_ENT_NO + 1
+                    V_Entno = Obj_DataAccess.GetMaxID(TABLE_NAME, "ENT_NO") + 1
+                    V_CurrentRow("ENT_NO") = V_Entno
                     V_DataTable.Rows.Add(V_CurrentRow)
                 Else
                     V_Entno = objAddress.T_ENT_NO
@@ -356,6 +355,7 @@ Namespace BusinessLogic
             SaveFinal_ROLL(V_DataTable, V_DataTable_Dtl, P_Dgv, V_Entno, P_BtnClick, p_HasError)
             ' Returns 1 only when SaveFinal_ROLL reported no error.
             If p_HasError = False Then
+                objAddress.T_ENT_NO = V_Entno
                 Return 1
             End If
 
@@ -375,13 +375,13 @@ Namespace BusinessLogic
             Dim V_ConnectionObject As New System.Data.SqlClient.SqlConnection(V_sSQLSTR)
             Dim LocalDataAdapter As New System.Data.SqlClient.SqlDataAdapter()
             Dim LocalCommandBuilder As New System.Data.SqlClient.SqlCommandBuilder()
-            Dim objTrans As SqlClient.SqlTransaction
+            Dim objTrans As SqlClient.SqlTransaction = Nothing
             Dim LocalCommand As SqlClient.SqlCommand = V_ConnectionObject.CreateCommand()
-            ' The connection is opened outside the Try. A failure to open or begin the transaction
-            ' throws to the caller instead of setting p_HasError.
-            V_ConnectionObject.Open()
-            objTrans = V_ConnectionObject.BeginTransaction
+            ' The connection is opened inside the Try. A failure to open or begin the transaction
+            ' sets p_HasError like any other failure.
             Try
+                V_ConnectionObject.Open()
+                objTrans = V_ConnectionObject.BeginTransaction
                 ' A command on a connection with an open transaction must have Transaction set, or
                 ' SqlCommand throws. The adapters below reuse this same command, so they run
                 ' inside the transaction too.
@@ -425,7 +425,9 @@ Namespace BusinessLogic
                 ' Rollback undoes the header write as well. It does not restore the DataRow states
                 ' that Update already accepted, so after a failure the same tables cannot just be
                 ' passed in again. SaveData_ROLL builds fresh ones on every call.
-                objTrans.Rollback()
+                If objTrans IsNot Nothing Then
+                    objTrans.Rollback()
+                End If
                 p_HasError = True
                 MsgBox(ex.Message)
             Finally
