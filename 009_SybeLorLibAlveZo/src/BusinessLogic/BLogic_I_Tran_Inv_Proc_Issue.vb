@@ -428,10 +428,10 @@ Namespace BusinessLogic
                 cmd.CommandText = "delete from " & TABLE_NAME & "        where " & ccc_co_query & " and ent_no=@ent_no"
                 cmd.ExecuteNonQuery()
 
-                ' Every grid row is released against P_PuEntNo, not against the row's own
-                ' col_puentno as in the save.
+                ' Every grid row is released against the row's own col_puentno, as in the
+                ' save.
                 For i = 0 To P_Dgv2.Rows.Count - 2
-                    cmd.CommandText = "update T_pu_dt set  CP = 0 where " & ccc_co_query & " and ent_no = @pu_entno and sr_no in (0," & Val(P_Dgv2.Item("col_pu_item_srno", i).Value) & ") and no_sr = " & Val(P_Dgv2.Item("col_Nosr", i).Value) & ""
+                    cmd.CommandText = "update T_pu_dt set  CP = 0 where " & ccc_co_query & " and ent_no = " & Val(P_Dgv2.Item("col_puentno", i).Value) & " and sr_no in (0," & Val(P_Dgv2.Item("col_pu_item_srno", i).Value) & ") and no_sr = " & Val(P_Dgv2.Item("col_Nosr", i).Value) & ""
                     cmd.ExecuteNonQuery()
 
                 Next
