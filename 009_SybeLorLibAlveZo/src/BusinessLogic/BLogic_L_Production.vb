@@ -227,7 +227,9 @@ Public Class BLogic_L_Production
             dsTable = New SqlDataAdapter(cmd)
             builder = New SqlCommandBuilder(dsTable)
             ' Every detail row is in the Added state, so this update only inserts.
-            dsTable.Update(P_Dt_Detail_Table)
+            If P_Dt_Detail_Table IsNot Nothing Then
+                dsTable.Update(P_Dt_Detail_Table)
+            End If
 
             trans.Commit()
         Catch ex As Exception
