@@ -89,9 +89,10 @@ Namespace BusinessLogic
                 dr("AC_AC_CODE") = objAddress.T_AC_AC_CODE
                 If objAddress.T_AC_CODE = 0 Then
                     ' The maximum is taken over all rows with no filter. With a highest AC_CODE of
-                    ' 120 the new row gets 121, while T_AC_CODE is left at 120.
+                    ' 120 the new row and T_AC_CODE both get 121.
                     objAddress.T_AC_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "AC_CODE")
-                    dr("AC_CODE") = objAddress.T_AC_CODE + 1
+                    objAddress.T_AC_CODE = objAddress.T_AC_CODE + 1
+                    dr("AC_CODE") = objAddress.T_AC_CODE
                     dt.Rows.Add(dr)
                 End If
                 Obj_DataAccess.DataTableUpdate("Select * from " & TABLE_NAME, dt)
