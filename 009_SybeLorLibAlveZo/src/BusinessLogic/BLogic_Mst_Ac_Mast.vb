@@ -104,9 +104,9 @@ Public Class BLogic_Mst_Ac_Mast
             objAddress.T_CREATE_DATE = data.Rows(0)("CREATE_DATE").ToString
             objAddress.T_SALESMN_CODE = Val(data.Rows(0)("SALESMN_CODE").ToString)
             objAddress.T_AREA_CODE = Val(data.Rows(0)("AREA_CODE").ToString)
-            ' A null E_COMM becomes an empty string, which CBool cannot convert, so this line
-            ' throws. "True", "False" and numeric text convert.
-            If CBool(data.Rows(0)("E_COMM").ToString) = True Then
+            ' A null E_COMM becomes an empty string, which CBool cannot convert, so it is read
+            ' as 0. "True", "False" and numeric text convert.
+            If data.Rows(0)("E_COMM").ToString <> "" AndAlso CBool(data.Rows(0)("E_COMM").ToString) = True Then
                 objAddress.T_E_COMM = 1
             Else
                 objAddress.T_E_COMM = 0
@@ -249,9 +249,9 @@ Public Class BLogic_Mst_Ac_Mast
             ' Substring throw, and the outer Catch then returns 0.
             If Not objAddress.T_CREATE_DATE.ToString.Substring(0, 1) = " " Then nRow("CREATE_DATE") = objAddress.T_CREATE_DATE
             If objAddress.T_AC_CODE = 0 Then
-                ' This holds the highest existing AC_CODE. The new row gets one more unless the
+                ' maxCode holds the highest existing AC_CODE. The new row gets one more unless the
                 ' name sets the code below.
-                objAddress.T_AC_CODE = objDataAccess.GetMaxID(TABLE_NAME, "AC_CODE")
+                Dim maxCode As Long = objDataAccess.GetMaxID(TABLE_NAME, "AC_CODE")
                 Dim xyz As Integer = 0
                 Try
                     ' A name of the form "XYZ" plus a number asks for that number as the code. For
@@ -267,13 +267,14 @@ Public Class BLogic_Mst_Ac_Mast
                 ' When no code comes from the name, the code is the highest existing AC_CODE plus
                 ' one. For example, a highest code of 310 gives 311.
                 If xyz = 0 Then
-                    nRow("AC_CODE") = objAddress.T_AC_CODE + 1
+                    nRow("AC_CODE") = maxCode + 1
                 Else
                     nRow("AC_CODE") = xyz
                 End If
                 data.Rows.Add(nRow)
             End If
             objDataAccess.DataTableUpdate("Select * from " & TABLE_NAME, data)
+            objAddress.T_AC_CODE = nRow("AC_CODE")
             Return 1
         Catch ex As Exception
             objDataAccess.RollbackTransaction()
