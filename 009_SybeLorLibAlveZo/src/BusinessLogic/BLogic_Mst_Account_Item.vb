@@ -110,7 +110,7 @@ Namespace BusinessLogic
 
                 da = New System.Data.SqlClient.SqlDataAdapter(cmd2)
                 cb = New System.Data.SqlClient.SqlCommandBuilder(da)
-                da.Update(P_Dt_Detail_Table)
+                If P_Dt_Detail_Table IsNot Nothing Then da.Update(P_Dt_Detail_Table)
                 tn1.Commit()
 
             Catch ex As Exception
