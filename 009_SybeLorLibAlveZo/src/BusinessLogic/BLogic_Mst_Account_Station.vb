@@ -113,7 +113,7 @@ Public Class BLogic_Mst_Account_Station
             sqlCommand.CommandText = "select * from " & TABLE_NAME & ""
             sqlAdapter = New System.Data.SqlClient.SqlDataAdapter(sqlCommand)
             sqlBuilder = New System.Data.SqlClient.SqlCommandBuilder(sqlAdapter)
-            sqlAdapter.Update(P_Dt_Detail_Table)
+            If P_Dt_Detail_Table IsNot Nothing Then sqlAdapter.Update(P_Dt_Detail_Table)
 
             sqlTransaction.Commit()
         Catch Ex As Exception
