@@ -25,6 +25,7 @@ Public Class BLogic_Mst_Book_Mn
         If data.Rows.Count > 0 Then
             objAddress.T_BOOK_CODE = Val(data.Rows(0)("book_code").ToString)
             objAddress.T_BOOK_NAME = data.Rows(0)("book_name").ToString
+            If Not IsDBNull(data.Rows(0)("view_log")) Then objAddress.T_VIEW_LOG = data.Rows(0)("view_log")
         Else
             objAddress = Nothing
         End If
