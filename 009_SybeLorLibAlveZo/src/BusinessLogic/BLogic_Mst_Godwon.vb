@@ -90,8 +90,8 @@ Namespace BusinessLogic
 
                 If objAddress.T_MST_CODE = 0 Then
                     'Get the maximum code
-                    objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MST_CODE")
-                    address("mst_code") = (objAddress.T_MST_CODE) + 1
+                    objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MST_CODE") + 1
+                    address("mst_code") = (objAddress.T_MST_CODE)
                     dt.Rows.Add(address)
                 End If
 
@@ -99,7 +99,7 @@ Namespace BusinessLogic
                 Obj_DataAccess.DataTableUpdate("Select * from " & TABLE_NAME, dt)
                 Return 1
             Catch ex As Exception
-                Obj_DataAccess.RollbackTransaction()
+                If Obj_DataAccess IsNot Nothing Then Obj_DataAccess.RollbackTransaction()
                 MsgBox(ex.Message)
                 Return 0
             Finally
