@@ -208,8 +208,8 @@ Namespace BusinessLogic
                 dr("IT_BUNDLE") = objAddress.T_IT_BUNDLE
                 dr("GST_2ND_PER") = objAddress.T_GST_2ND_PER
                 If objAddress.T_ITEM_CODE = 0 Then
-                    ' The object keeps the GetMaxID result, not the code actually saved. If
-                    ' GetMaxID returns 57, the row gets 58 but T_ITEM_CODE stays 57.
+                    ' T_ITEM_CODE first holds the GetMaxID result and is then set to the code
+                    ' actually saved. If GetMaxID returns 57, the row and T_ITEM_CODE get 58.
                     objAddress.T_ITEM_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "ITEM_CODE")
                     itemValue = 0
                     Try
@@ -225,10 +225,11 @@ Namespace BusinessLogic
                     ' When the name gives 0, as with "XYZ0" or "XYZabc", the code falls back to
                     ' max + 1.
                     If itemValue = 0 Then
-                        dr("ITEM_CODE") = objAddress.T_ITEM_CODE + 1
+                        objAddress.T_ITEM_CODE = objAddress.T_ITEM_CODE + 1
                     Else
-                        dr("ITEM_CODE") = itemValue
+                        objAddress.T_ITEM_CODE = itemValue
                     End If
+                    dr("ITEM_CODE") = objAddress.T_ITEM_CODE
                     ' Only a new row needs adding. An edited row already belongs to dt.
                     dt.Rows.Add(dr)
                 End If
