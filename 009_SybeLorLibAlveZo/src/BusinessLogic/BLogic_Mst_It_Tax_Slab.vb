@@ -95,8 +95,8 @@ Namespace BusinessLogic
                 ' A new slab normally gets max + 1 (max 7 gives 8). A name starting with "XYZ"
                 ' followed by a nonzero number uses that number instead ("XYZ12" gives 12).
                 If objAddress.T_SLAB_CODE = 0 Then
-                    ' The object keeps the max value. Only the row gets the new code.
-                    objAddress.T_SLAB_CODE = objDataAccess.GetMaxID(TABLE_NAME, "SLAB_CODE")
+                    ' The object gets the new code once the row has been saved.
+                    Dim Max_SlabCode = objDataAccess.GetMaxID(TABLE_NAME, "SLAB_CODE")
                     Dim SLabCode_Integer As Integer = 0
                     Try
                         If objAddress.T_SLAB_NAME.ToString.Substring(0, 3).ToString = "XYZ" Then
@@ -106,7 +106,7 @@ Namespace BusinessLogic
                         SLabCode_Integer = 0
                     End Try
                     If SLabCode_Integer = 0 Then
-                        dr("SLAB_CODE") = objAddress.T_SLAB_CODE + 1
+                        dr("SLAB_CODE") = Max_SlabCode + 1
                     Else
                         dr("SLAB_CODE") = SLabCode_Integer
                     End If
@@ -114,6 +114,7 @@ Namespace BusinessLogic
                 End If
                 ' Returns 1 on success and 0 after showing the error.
                 objDataAccess.DataTableUpdate("Select * from " & TABLE_NAME, dt)
+                objAddress.T_SLAB_CODE = dr("SLAB_CODE")
                 Return 1
             Catch ex As Exception
                 objDataAccess.RollbackTransaction()
