@@ -75,10 +75,11 @@ Public Class BLogic_Mst_Itg_Mast
                 ' Zero comes from no prefix or a non-numeric suffix. It falls back to GetMaxID's
                 ' value plus one, so 118 gives 119.
                 If intTmp = 0 Then
-                    dtrAddress("GRIT_CODE") = objAddress.T_GRIT_CODE + 1
+                    objAddress.T_GRIT_CODE = objAddress.T_GRIT_CODE + 1
                 Else
-                    dtrAddress("GRIT_CODE") = intTmp
+                    objAddress.T_GRIT_CODE = intTmp
                 End If
+                dtrAddress("GRIT_CODE") = objAddress.T_GRIT_CODE
 
                 tmpDataTable.Rows.Add(dtrAddress)
             Else
