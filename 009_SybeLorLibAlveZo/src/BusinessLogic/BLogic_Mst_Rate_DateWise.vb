@@ -43,8 +43,8 @@ Namespace BusinessLogic
             Obj_Dao_Rec_Detail = New DataAccess
             Try 'Save Detail Table Data
                 ' The last grid row is not saved. SR_NO counts from 1 in grid order.
+                Dt_Detail_Table = Obj_Dao_Rec_Detail.GetSchema(BLogic_Mst_Rate_DateWise.TABLE_NAME)
                 For VsDetLoopCnt As Integer = 0 To P_Dgv.Rows.Count - 2
-                    If VsDetLoopCnt = 0 Then Dt_Detail_Table = Obj_Dao_Rec_Detail.GetSchema(BLogic_Mst_Rate_DateWise.TABLE_NAME)
                     Dr_Detail_Row = Dt_Detail_Table.NewRow
 
                     Dr_Detail_Row("CO_PATH") = EltaNex.EltaNex.ccc_co_path
