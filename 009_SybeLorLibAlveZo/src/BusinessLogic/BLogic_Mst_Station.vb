@@ -87,6 +87,7 @@ Public Class BLogic_Mst_Station
                 Else
                     dtrAddress("ST_CODE") = intTmp
                 End If
+                objAddress.T_ST_CODE = dtrAddress("ST_CODE")
 
                 tmpDataTable.Rows.Add(dtrAddress)
             Else
