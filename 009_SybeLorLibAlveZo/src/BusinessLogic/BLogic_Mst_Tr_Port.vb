@@ -90,7 +90,7 @@ Namespace BusinessLogic
                 ' name gets the highest stored code plus one. For example, with a highest code of
                 ' 17, "Road Lines" gets 18 and "XYZ42" gets 42.
                 If objAddress.T_TRNS_CODE = 0 Then
-                    ' The object keeps this highest code, not the code written to the row.
+                    ' The object holds this highest code until the code written to the row is known.
                     objAddress.T_TRNS_CODE = da.GetMaxID(TABLE_NAME, "trns_code")
                     Dim auto_code As Integer = 0
                     Try
@@ -108,6 +108,7 @@ Namespace BusinessLogic
                     Else
                         dr("TRNS_CODE") = auto_code
                     End If
+                    objAddress.T_TRNS_CODE = Val(dr("TRNS_CODE").ToString())
                     ' Only a new row is added here. An edited row already belongs to dt, so its
                     ' changes are saved by the same update.
                     dt.Rows.Add(dr)
