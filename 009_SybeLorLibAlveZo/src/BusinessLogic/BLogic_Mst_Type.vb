@@ -68,7 +68,7 @@ Namespace BusinessLogic
                 ' code plus one, so 30 becomes 31. Names under three characters, or a prefix with
                 ' no number after it, fall back to plus one.
                 If objAddress.T_MST_CODE = 0 Then
-                    ' The object is left holding the highest code, not the new one.
+                    ' The object is left holding the new code.
                     objAddress.T_MST_CODE = da.GetMaxID(TABLE_NAME, "mst_code")
                     Dim auto_code As Integer = 0
                     Try
@@ -79,10 +79,11 @@ Namespace BusinessLogic
                         auto_code = 0
                     End Try
                     If auto_code = 0 Then
-                        dr("MST_CODE") = objAddress.T_MST_CODE + 1
+                        objAddress.T_MST_CODE = objAddress.T_MST_CODE + 1
                     Else
-                        dr("MST_CODE") = auto_code
+                        objAddress.T_MST_CODE = auto_code
                     End If
+                    dr("MST_CODE") = objAddress.T_MST_CODE
                     ' Only new rows are added. Edits are already tracked in dt.
                     dt.Rows.Add(dr)
                 End If
