@@ -9,6 +9,7 @@ Public Class BLogic_RCashBank
     Dim Bus_CommLogic As New BLogic_Com_Function
 
     Dim TUNQ_ENTNO As Integer
+    Dim TSaveFailed As Boolean
 
     Dim TUserNm As String
     Dim TBook As String
@@ -60,6 +61,7 @@ Public Class BLogic_RCashBank
         ' Rows are only written here, after all of them have been built, so a failed build stores
         ' nothing.
         SaveFinal_ROLL(TSave_MainTable)
+        TError = TSaveFailed
 
         If TError = False Then
             TRetValue = 1
@@ -73,6 +75,7 @@ Public Class BLogic_RCashBank
 
     Public Sub SaveFinal_ROLL(ByVal P_Sv_Main_Table As Object)
 
+        TSaveFailed = False
         Dim GetconSTR As String = All_sSQL_Strg
         Dim sqlconobj As New SqlClient.SqlConnection(GetconSTR)
         Dim SQLDSAObj As New SqlClient.SqlDataAdapter
@@ -95,6 +98,7 @@ Public Class BLogic_RCashBank
             SqlTrans.Commit()
         Catch ex As Exception
             SqlTrans.Rollback()
+            TSaveFailed = True
             MsgBox(ex.Message)
         Finally
             If sqlconobj IsNot Nothing Then
