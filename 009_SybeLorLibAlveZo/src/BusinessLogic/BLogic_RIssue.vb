@@ -9,6 +9,7 @@ Public Class BLogic_RIssue
     Dim Bus_CommLogic As New BLogic_Com_Function
     Private TUNQ_ENTNO As Integer
     Private TUserNm, TBook As String
+    Private TSaveFailed As Boolean
     Private Obj_DataAccess As New DataAccess
     Private Shared ReadOnly TABLE_NAME As String = "R_LOGISSUE"
     ''' <summary>
@@ -43,7 +44,9 @@ Public Class BLogic_RIssue
 
         Dim IsDistribute As Boolean = False
 
+        TSaveFailed = False
         SaveFinal_ROLL(Obj_MainTable)
+        IsDistribute = TSaveFailed
 
         If Not IsDistribute Then
             Return 1
@@ -79,6 +82,7 @@ Public Class BLogic_RIssue
 
         Catch Ex As Exception
             oTrans.Rollback()
+            TSaveFailed = True
             MsgBox(Ex.Message)
         Finally
             If Not oConn Is Nothing Then
@@ -92,41 +96,37 @@ Public Class BLogic_RIssue
         Dim RtNumcnt As Integer
         Dim DRow As DataRow
         Dim Obj_DataAccess As New DataAccess
-        Try
-            DRow = P_SetDataTable.NewRow
-            DRow("UNQ_ENTNO") = TUNQ_ENTNO
-            DRow("BOOK") = TBook
-            DRow("ENTRY_TYPE") = P_Entry_Type
-            DRow("MUSER") = TUserNm
-            DRow("MDATE") = Date.Now
-            DRow("CO_PATH") = ccc_co_path
+        DRow = P_SetDataTable.NewRow
+        DRow("UNQ_ENTNO") = TUNQ_ENTNO
+        DRow("BOOK") = TBook
+        DRow("ENTRY_TYPE") = P_Entry_Type
+        DRow("MUSER") = TUserNm
+        DRow("MDATE") = Date.Now
+        DRow("CO_PATH") = ccc_co_path
 
-            ' Only the first source row is copied. An empty source throws here, and no row is
-            ' added.
-            DRow("ENT_NO") = P_GetDataTable.Rows(0).Item("ENT_NO")
-            DRow("TR_CODE") = P_GetDataTable.Rows(0).Item("TR_CODE")
-            DRow("AC_CODE") = P_GetDataTable.Rows(0).Item("AC_CODE")
-            DRow("PU_CODE") = P_GetDataTable.Rows(0).Item("PU_CODE")
-            DRow("ITEM_CODE") = P_GetDataTable.Rows(0).Item("ITEM_CODE")
-            DRow("NCCHLN_NO") = P_GetDataTable.Rows(0).Item("NCCHLN_NO")
-            DRow("CHLN_DATE") = P_GetDataTable.Rows(0).Item("CHLN_DATE")
-            DRow("PU_BILLNO") = P_GetDataTable.Rows(0).Item("PU_BILLNO")
+        ' Only the first source row is copied. An empty source throws here, and no row is
+        ' added.
+        DRow("ENT_NO") = P_GetDataTable.Rows(0).Item("ENT_NO")
+        DRow("TR_CODE") = P_GetDataTable.Rows(0).Item("TR_CODE")
+        DRow("AC_CODE") = P_GetDataTable.Rows(0).Item("AC_CODE")
+        DRow("PU_CODE") = P_GetDataTable.Rows(0).Item("PU_CODE")
+        DRow("ITEM_CODE") = P_GetDataTable.Rows(0).Item("ITEM_CODE")
+        DRow("NCCHLN_NO") = P_GetDataTable.Rows(0).Item("NCCHLN_NO")
+        DRow("CHLN_DATE") = P_GetDataTable.Rows(0).Item("CHLN_DATE")
+        DRow("PU_BILLNO") = P_GetDataTable.Rows(0).Item("PU_BILLNO")
 
-            DRow("ITEM_CODE") = P_GetDataTable.Rows(0).Item("ITEM_CODE")
-            ' Issue columns ISS_* are stored under the audit names IT_*.
-            DRow("IT_PCS") = P_GetDataTable.Rows(0).Item("ISS_PCS")
-            DRow("IT_QTY") = P_GetDataTable.Rows(0).Item("ISS_QTY")
-            DRow("IT_KGS") = P_GetDataTable.Rows(0).Item("ISS_KGS")
-            DRow("PU_RATE") = P_GetDataTable.Rows(0).Item("PU_RATE")
-            DRow("JOB_RATE") = P_GetDataTable.Rows(0).Item("JOB_RATE")
+        DRow("ITEM_CODE") = P_GetDataTable.Rows(0).Item("ITEM_CODE")
+        ' Issue columns ISS_* are stored under the audit names IT_*.
+        DRow("IT_PCS") = P_GetDataTable.Rows(0).Item("ISS_PCS")
+        DRow("IT_QTY") = P_GetDataTable.Rows(0).Item("ISS_QTY")
+        DRow("IT_KGS") = P_GetDataTable.Rows(0).Item("ISS_KGS")
+        DRow("PU_RATE") = P_GetDataTable.Rows(0).Item("PU_RATE")
+        DRow("JOB_RATE") = P_GetDataTable.Rows(0).Item("JOB_RATE")
 
-            P_SetDataTable.Rows.Add(DRow)
+        P_SetDataTable.Rows.Add(DRow)
 
-            RtNumcnt = P_SetDataTable.Rows.Count
-            RtNumcnt = RtNumcnt
-        Catch ex As Exception
-            MsgBox(ex.Message & ex.StackTrace)
-        End Try
+        RtNumcnt = P_SetDataTable.Rows.Count
+        RtNumcnt = RtNumcnt
     End Sub
 
 
