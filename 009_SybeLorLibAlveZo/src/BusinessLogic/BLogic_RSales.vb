@@ -49,7 +49,7 @@ Public Class BLogic_RSales
                 MainDataSave(P_Sv_Main_Table, New_MainTable, "NEW")
 
                 If Not Old_DetlTable Is Nothing Then DetlDataSave(P_Sv_Detl_Table, Old_DetlTable, "OLD")
-                If Not Old_DetlTable Is Nothing Then DetlDataSave(P_Sv_Detl_Table, New_DetlTable, "NEW")
+                If Not New_DetlTable Is Nothing Then DetlDataSave(P_Sv_Detl_Table, New_DetlTable, "NEW")
             End If
         Catch Ex As Exception
             MsgBox(Ex.Message)
