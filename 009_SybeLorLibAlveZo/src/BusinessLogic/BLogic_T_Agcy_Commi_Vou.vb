@@ -134,11 +134,9 @@ Namespace BusinessLogic
                 T_dr_mn_trn("TDS_AMT") = objAddress.T_TDS_AMT
 
                 If objAddress.T_ENT_NO = 0 Then
-                    ' A new voucher takes the current highest ENT_NO plus one. If the max is 41,
-                    ' the row gets 42 but objAddress.T_ENT_NO is left at 41. Read the number back
-                    ' from the row, as M_EntNo does below.
-                    objAddress.T_ENT_NO = objOBL.GetMaxID(TABLE_NAME, "ENT_NO")
-                    T_dr_mn_trn("ENT_NO") = objAddress.T_ENT_NO + 1
+                    ' A new voucher takes the current highest ENT_NO plus one. objAddress.T_ENT_NO
+                    ' takes the new number only once the save succeeds.
+                    T_dr_mn_trn("ENT_NO") = objOBL.GetMaxID(TABLE_NAME, "ENT_NO") + 1
                     T_Dt_Mn_Table.Rows.Add(T_dr_mn_trn)
                 End If
 
@@ -196,7 +194,7 @@ Namespace BusinessLogic
             Dim T_HasError As Boolean = False
 
             SaveFinal_ROLL(T_Dt_Mn_Table, T_Dt_Dtl_Table, P_Dgv, M_EntNo, P_BtnClick, T_HasError, P_Receipt_Payment, objAddress.T_AC_CODE, T_Cash_Adjust, TT_LastYear_Get_AcCode, M_NcVou_NO)
-            If T_HasError = False Then : Return 1
+            If T_HasError = False Then : objAddress.T_ENT_NO = M_EntNo : Return 1
             Else : Return 0
             End If
 
