@@ -368,8 +368,8 @@ Public Class BLogic_T_Cash_OldMn
             Save_AddLess_Entery_To_Trandata(T1amt2, T1pm2, p_adls_cd + 2, p_adls_cd2, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per2)
             Save_AddLess_Entery_To_Trandata(T1amt3, T1pm3, p_adls_cd + 4, p_adls_cd3, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per3)
             Save_AddLess_Entery_To_Trandata(T1amt4, T1pm4, p_adls_cd + 6, p_adls_cd4, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per4)
-            Save_AddLess_Entery_To_Trandata(T1amt5, T1pm5, p_adls_cd + 8, T_Adls_Code6, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per5)
-            Save_AddLess_Entery_To_Trandata(T1amt6, T1pm6, p_adls_cd + 10, p_adls_cd6, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per6)
+            Save_AddLess_Entery_To_Trandata(T1amt5, T1pm5, p_adls_cd + 8, p_adls_cd5, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per5)
+            Save_AddLess_Entery_To_Trandata(T1amt6, T1pm6, p_adls_cd + 10, T_Adls_Code6, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per6)
             Save_AddLess_Entery_To_Trandata(T1amt7, T1pm7, p_adls_cd + 12, T_Adls_Code7, dt_TranData1_Table, objAddress, tt_ChFormat_InvoiceNo, P_Per7)
             p_adls_cd = p_adls_cd + 18
          Next
