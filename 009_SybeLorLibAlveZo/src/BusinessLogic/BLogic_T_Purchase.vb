@@ -1219,7 +1219,7 @@ Public Class BLogic_T_Purchase
                 Dr_Main_TranData("remark_1") = objAddress.T_AC_NAME.ToString.Trim & " BlNo." & objAddress.T_NCBILL_NO.ToString.Trim
                 Dr_Main_TranData("remark_2") = ""
                 Dr_Main_TranData("sp_type") = TABLE_SPTYPE
-                Dr_Main_TranData("cbj") = JS_Validation.TABLE_SL
+                Dr_Main_TranData("cbj") = JS_Validation.TABLE_PU
                 Dr_Main_TranData("pend") = ""
                 Try
                     Dr_Main_TranData("bill_no") = Val(objAddress.T_NCBILL_NO)
@@ -1255,7 +1255,7 @@ Public Class BLogic_T_Purchase
                 Dr_Main_TranData("remark_1") = objAddress.T_AC_NAME.ToString.Trim & " BlNo." & objAddress.T_NCBILL_NO.ToString.Trim
                 Dr_Main_TranData("remark_2") = ""
                 Dr_Main_TranData("sp_type") = TABLE_SPTYPE
-                Dr_Main_TranData("cbj") = JS_Validation.TABLE_SL
+                Dr_Main_TranData("cbj") = JS_Validation.TABLE_PU
                 Dr_Main_TranData("pend") = ""
                 Dr_Main_TranData("bill_no") = Val(objAddress.T_NCBILL_NO)
                 Dr_Main_TranData("chq_sele") = 0
