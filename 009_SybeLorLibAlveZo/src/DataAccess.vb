@@ -26,6 +26,7 @@ Public Class DataAccess
             Using cmd As SqlCommand = JS_Zconn.CreateCommand()
                 cmd.CommandText = cmdText
                 cmd.CommandType = CommandType.Text
+                cmd.Transaction = JS_Ztxn
 
                 If cmdParms IsNot Nothing Then
                     For Each parm As SqlParameter In cmdParms
@@ -34,13 +35,12 @@ Public Class DataAccess
                 End If
 
                 Using adp As New SqlDataAdapter(cmd)
-                    cmd.ExecuteNonQuery()
                     adp.Fill(v_ds, P_Table)
                 End Using
             End Using
 
         Finally
-            If JS_Zconn IsNot Nothing Then
+            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
                 JS_Zconn.Close()
                 JS_Zconn = Nothing
             End If
@@ -66,7 +66,6 @@ Public Class DataAccess
                 End If
 
                 Using adp As New SqlDataAdapter(cmd)
-                    cmd.ExecuteNonQuery()
                     adp.Fill(v_ds, P_Table)
                 End Using
             End Using
@@ -90,6 +89,7 @@ Public Class DataAccess
                 Using cmd As SqlCommand = JS_Zconn.CreateCommand()
                     cmd.CommandText = cmdText
                     cmd.CommandType = CommandType.Text
+                    cmd.Transaction = JS_Ztxn
                     If cmdParms IsNot Nothing Then
                         For Each parm As SqlParameter In cmdParms
                             cmd.Parameters.Add(parm)
@@ -102,7 +102,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing Then
+            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
                 JS_Zconn.Close()
                 JS_Zconn = Nothing
             End If
@@ -119,6 +119,7 @@ Public Class DataAccess
                 Using cmd As SqlCommand = JS_Zconn.CreateCommand()
                     cmd.CommandText = cmdText
                     cmd.CommandType = CommandType.StoredProcedure
+                    cmd.Transaction = JS_Ztxn
                     If cmdParms IsNot Nothing Then
                         For Each parm As SqlParameter In cmdParms
                             cmd.Parameters.Add(parm)
@@ -131,7 +132,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing Then
+            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
                 JS_Zconn.Close()
                 JS_Zconn = Nothing
             End If
@@ -148,6 +149,7 @@ Public Class DataAccess
                 Using cmd As SqlCommand = JS_Zconn.CreateCommand()
                     cmd.CommandText = cmdText + " Where " + EltaNex.EltaNex.ccc_co_query + " and " + CmdWhere + ""
                     cmd.CommandType = CommandType.Text
+                    cmd.Transaction = JS_Ztxn
                     If cmdParms IsNot Nothing Then
                         For Each parm As SqlParameter In cmdParms
                             cmd.Parameters.Add(parm)
@@ -160,7 +162,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing Then
+            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
                 JS_Zconn.Close()
                 JS_Zconn = Nothing
             End If
@@ -219,7 +221,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			MsgBox(ex.Message)
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -246,7 +248,7 @@ Public Class DataAccess
 		Catch ex As Exception
 
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -276,7 +278,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			MsgBox(ex.Message)
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -303,7 +305,7 @@ Public Class DataAccess
     Catch ex As Exception
       MsgBox(ex.Message)
     Finally
-      If JS_Zconn IsNot Nothing Then
+      If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
         JS_Zconn.Close()
         JS_Zconn = Nothing
       End If
@@ -337,7 +339,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return 0
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -371,7 +373,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return New String() {0, ex.Message}
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -405,7 +407,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return New String() {0, ex.Message}
 		Finally
-			If JS_Zconn IsNot Nothing Then
+			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
 				JS_Zconn.Close()
 				JS_Zconn = Nothing
 			End If
@@ -439,7 +441,7 @@ Public Class DataAccess
         Catch ex As Exception
           MsgBox(ex.Message)
     Finally
-      If JS_Zconn IsNot Nothing Then
+      If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
         JS_Zconn.Close()
         JS_Zconn = Nothing
       End If
@@ -447,28 +449,34 @@ Public Class DataAccess
     End Function
 
     Public Function ExecuteScalar(ByVal cmdText As String, ByVal cmdParms As SqlParameter()) As Object
+        Try
 
-
-        If JS_Zconn Is Nothing Then
-            JS_Zconn = New SqlConnection(connectionString)
-            JS_Zconn.Open()
-        End If
-
-        Using cmd As SqlCommand = JS_Zconn.CreateCommand()
-            cmd.CommandText = cmdText
-            cmd.CommandType = CommandType.StoredProcedure
-            cmd.Transaction = JS_Ztxn
-
-            If cmdParms IsNot Nothing Then
-                For Each parm As SqlParameter In cmdParms
-                    cmd.Parameters.Add(parm)
-                Next
+            If JS_Zconn Is Nothing Then
+                JS_Zconn = New SqlConnection(connectionString)
+                JS_Zconn.Open()
             End If
 
-            Dim v_return As Object
-            v_return = cmd.ExecuteScalar()
-            Return v_return
-        End Using
+            Using cmd As SqlCommand = JS_Zconn.CreateCommand()
+                cmd.CommandText = cmdText
+                cmd.CommandType = CommandType.StoredProcedure
+                cmd.Transaction = JS_Ztxn
+
+                If cmdParms IsNot Nothing Then
+                    For Each parm As SqlParameter In cmdParms
+                        cmd.Parameters.Add(parm)
+                    Next
+                End If
+
+                Dim v_return As Object
+                v_return = cmd.ExecuteScalar()
+                Return v_return
+            End Using
+        Finally
+            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
+                JS_Zconn.Close()
+                JS_Zconn = Nothing
+            End If
+        End Try
 
     End Function
 
@@ -498,9 +506,14 @@ Public Class DataAccess
     End Sub
 
     Public Sub RollbackTransaction()
-        If JS_Ztxn IsNot Nothing Then
-            JS_Ztxn.Rollback()
-        End If
+        Try
+            If JS_Ztxn IsNot Nothing Then
+                JS_Ztxn.Rollback()
+            End If
+        Finally
+            JS_Ztxn = Nothing
+            CloseConnection()
+        End Try
     End Sub
 
 
