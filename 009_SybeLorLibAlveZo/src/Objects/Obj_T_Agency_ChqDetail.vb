@@ -2,7 +2,7 @@ Namespace Objects
 Public Class Obj_T_Agency_ChqDetail
     Public T_CO_PATH As String = String.Empty
     Public T_ENT_NO As Integer = 0
-    Public T_CHQ_NO As String = 0
+    Public T_CHQ_NO As String = String.Empty
     Public T_CHQ_DATE As String = String.Empty
     Public T_CHQ_CODE As Integer = 0
     Public T_CHQ_BANK As String = String.Empty
