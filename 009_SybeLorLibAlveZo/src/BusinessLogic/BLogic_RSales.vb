@@ -12,13 +12,14 @@ Public Class BLogic_RSales
     Private Bus_CommLogic As New BLogic_Com_Function
     Private TUNQ_ENTNO As Int32
     Private TUserNm, TBook As String
+    Private TSaveFailed As Boolean
     Dim Obj_DataAccess As New DataAccess
 
 #Region "SAVING FUNCTION"
     ''' <summary>
     ''' Logs an audit snapshot of a sales entry. "DEL" logs only the old values, tagged DEL. Any
-    ''' other value logs the old values as OLD and the new ones as NEW. Returns 0 when building the
-    ''' log rows throws, otherwise 1.
+    ''' other value logs the old values as OLD and the new ones as NEW. Returns 0 when building or
+    ''' writing the log rows fails, otherwise 1.
     ''' </summary>
     Public Function SaveData_ROLL(ByVal Old_MainTable As DataTable, ByVal New_MainTable As DataTable, ByVal Old_DetlTable As DataTable, ByVal New_DetlTable As DataTable, ByVal PBook As String, ByVal PUserNm As String, ByVal TEntry_EDIT_DEL As String) As Integer
 
@@ -58,6 +59,7 @@ Public Class BLogic_RSales
 
         THistoryTable = False
         SaveFinal_ROLL(P_Sv_Main_Table, P_Sv_Detl_Table)
+        THistoryTable = TSaveFailed
 
         If THistoryTable = False Then
             Return 1
@@ -81,6 +83,7 @@ Public Class BLogic_RSales
         Dim Sql_Trans As SqlTransaction
         Dim update_Cmd As SqlCommand
 
+        TSaveFailed = False
         Con = New SqlClient.SqlConnection(ST_thiscon)
         update_Cmd = Con.CreateCommand
         Con.Open()
@@ -107,6 +110,7 @@ Public Class BLogic_RSales
             Sql_Trans.Commit()
         Catch Ex As Exception
             Sql_Trans.Rollback()
+            TSaveFailed = True
             MsgBox(Ex.Message)
         Finally
             If Not Con Is Nothing Then
