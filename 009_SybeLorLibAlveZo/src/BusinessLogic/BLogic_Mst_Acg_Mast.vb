@@ -141,12 +141,13 @@ Namespace BusinessLogic
                     End Try
 
                     ' Otherwise the code is the maximum plus one, e.g. 120 gives 121. In both
-                    ' branches objAddress.T_GRAC_CODE keeps the maximum, not the saved code.
+                    ' branches objAddress.T_GRAC_CODE then takes the saved code.
                     If MxC = 0 Then
                         address("grac_code") = (objAddress.T_GRAC_CODE) + 1
                     Else
                         address("grac_code") = (MxC)
                     End If
+                    objAddress.T_GRAC_CODE = address("grac_code")
 
                     dt.Rows.Add(address)
                 End If

@@ -64,7 +64,7 @@ Namespace BusinessLogic
                 ' "XYZ12" stores code 12. Any other name stores the highest code plus one, so 5
                 ' becomes 6. Short names and a bare prefix fall back to plus one.
                 If objAddress.T_AREA_CODE = 0 Then
-                    ' The object keeps the highest code, not the stored one.
+                    ' The object holds the highest code until the stored one is known.
                     objAddress.T_AREA_CODE = da.GetMaxID(TABLE_NAME, "Area_code")
                     Dim auto_code As Integer = 0
                     Try
@@ -79,6 +79,7 @@ Namespace BusinessLogic
                     Else
                         dr("Area_code") = auto_code
                     End If
+                    objAddress.T_AREA_CODE = dr("Area_code")
                     dt.Rows.Add(dr)
                 End If
 

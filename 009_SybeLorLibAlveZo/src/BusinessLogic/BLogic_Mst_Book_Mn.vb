@@ -53,10 +53,10 @@ Public Class BLogic_Mst_Book_Mn
             nRow("book_name") = objAddress.T_BOOK_NAME
             nRow("view_log") = objAddress.T_VIEW_LOG
             If objAddress.T_BOOK_CODE = 0 Then
-                ' The new row gets the highest nonzero BOOK_CODE plus one. For example, a highest
-                ' code of 7 gives the new row 8.
-                objAddress.T_BOOK_CODE = objDataAccess.GetMaxID_ByQuery_Without_CoPath(TABLE_NAME, "BOOK_CODE", "BOOK_CODE<>0")
-                nRow("book_code") = objAddress.T_BOOK_CODE + 1
+                ' The new row and the object get the highest nonzero BOOK_CODE plus one. For
+                ' example, a highest code of 7 gives 8.
+                objAddress.T_BOOK_CODE = objDataAccess.GetMaxID_ByQuery_Without_CoPath(TABLE_NAME, "BOOK_CODE", "BOOK_CODE<>0") + 1
+                nRow("book_code") = objAddress.T_BOOK_CODE
                 data.Rows.Add(nRow)
             End If
             ' Returns 1 when saved and 0 when an exception was shown to the user.

@@ -100,8 +100,8 @@ Public Class BLogic_Mst_Chq_Opening
             ' A new entry gets the highest ENT_NO plus one. For example, 40 gives 41. SRAL_NO is
             ' saved as passed and is not renumbered here.
             If objAddress.T_ENT_NO = 0 Then
-                objAddress.T_ENT_NO = objDataAccess.GetMaxID(TABLE_NAME, "ENT_NO")
-                nRow("ENT_NO") = objAddress.T_ENT_NO + 1
+                objAddress.T_ENT_NO = objDataAccess.GetMaxID(TABLE_NAME, "ENT_NO") + 1
+                nRow("ENT_NO") = objAddress.T_ENT_NO
                 data.Rows.Add(nRow)
             End If
             objDataAccess.DataTableUpdate("Select * from " & TABLE_NAME, data)

@@ -69,8 +69,7 @@ Namespace BusinessLogic
                 ' A new code is the current maximum plus one, e.g. a maximum of 7 gives 8. A name
                 ' starting with "XYZ" followed by a number takes that number as the code, e.g.
                 ' XYZ30 gives 30. A name shorter than three characters throws inside the Try and
-                ' keeps the plus-one rule. objAddress is left holding the maximum, not the stored
-                ' code.
+                ' keeps the plus-one rule. objAddress is left holding the stored code.
                 If objAddress.T_COLOUR_CODE = 0 Then
                     objAddress.T_COLOUR_CODE = objDataAccess.GetMaxID(BLogic_Mst_Colour.TABLE_NAME, "Colour_code")
                     Dim Vr_Length As Integer = 0
@@ -86,6 +85,7 @@ Namespace BusinessLogic
                     Else
                         drwMst("Colour_code") = Vr_Length
                     End If
+                    objAddress.T_COLOUR_CODE = drwMst("Colour_code")
                     ' Only new rows are added. An edited row already belongs to the table and is
                     ' written back as a change.
                     dtbMst.Rows.Add(drwMst)

@@ -80,6 +80,7 @@ Public Class BLogic_Mst_Drawer
                 Else
                     dtrAddress("MST_CODE") = intTmp
                 End If
+                objAddress.T_MST_CODE = dtrAddress("MST_CODE")
 
                 tmpDataTable.Rows.Add(dtrAddress)
             Else

@@ -59,9 +59,9 @@ Public Class BLogic_Mst_Driver
 
             If objAddress.T_MST_CODE = 0 Then
                 ' No name prefix is checked here. The new code is always GetMaxID's value plus
-                ' one, so 12 gives 13. The object keeps the value GetMaxID returned.
-                objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MST_CODE")
-                dtrAddress("mst_code") = objAddress.T_MST_CODE + 1
+                ' one, so 12 gives 13. The object takes the new code too.
+                objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MST_CODE") + 1
+                dtrAddress("mst_code") = objAddress.T_MST_CODE
                 tmpDataTable.Rows.Add(dtrAddress)
             Else
 

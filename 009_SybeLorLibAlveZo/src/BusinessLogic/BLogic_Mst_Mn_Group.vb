@@ -59,9 +59,9 @@ Public Class BLogic_Mst_Mn_Group
 
             If objAddress.T_MAIN_CODE = 0 Then
                 ' New groups always get GetMaxID's value plus one, so 9 gives 10. There is no XYZ
-                ' name prefix here. The object keeps the value GetMaxID returned.
-                objAddress.T_MAIN_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MAIN_CODE")
-                dtrAddress("main_code") = objAddress.T_MAIN_CODE + 1
+                ' name prefix here. The object takes the new code too.
+                objAddress.T_MAIN_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "MAIN_CODE") + 1
+                dtrAddress("main_code") = objAddress.T_MAIN_CODE
                 tmpDataTable.Rows.Add(dtrAddress)
             Else
 

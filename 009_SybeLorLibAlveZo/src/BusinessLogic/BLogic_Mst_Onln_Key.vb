@@ -76,8 +76,8 @@ Public Class BLogic_Mst_Onln_Key
 
             If objAddress.T_MST_CODE = 0 Then
                 ' The new key's code is GetMaxID's value plus one, so 3 gives 4.
-                objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "mst_code")
-                dtrAddress("mst_code") = objAddress.T_MST_CODE + 1
+                objAddress.T_MST_CODE = Obj_DataAccess.GetMaxID(TABLE_NAME, "mst_code") + 1
+                dtrAddress("mst_code") = objAddress.T_MST_CODE
                 tmpDataTable.Rows.Add(dtrAddress)
             Else
 

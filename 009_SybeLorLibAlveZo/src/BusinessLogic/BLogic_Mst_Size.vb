@@ -72,7 +72,7 @@ Namespace BusinessLogic
                 ' The new code is the current maximum plus one, e.g. a maximum of 14 gives 15. A
                 ' name of "XYZ" followed by a number uses that number instead, e.g. XYZ20 gives
                 ' 20. Names shorter than three characters fall into the Catch and keep the
-                ' plus-one rule. objAddress keeps the maximum, not the saved code.
+                ' plus-one rule. objAddress keeps the saved code.
                 If objAddress.T_SIZE_CODE = 0 Then
                     objAddress.T_SIZE_CODE = objDataAccess.GetMaxID(BLogic_Mst_Size.TABLE_NAME, "Size_code")
                     Dim Vr_Length As Integer = 0
@@ -88,6 +88,7 @@ Namespace BusinessLogic
                     Else
                         drwMst("Size_code") = Vr_Length
                     End If
+                    objAddress.T_SIZE_CODE = drwMst("Size_code")
                     ' Only new rows are added. An edited row is already in the table and is saved
                     ' as a change.
                     dtbMst.Rows.Add(drwMst)

@@ -79,7 +79,7 @@ Public Class BLogic_Mst_Unit
 
             ' A new unit normally gets the maximum unit_code plus one. A name of "XYZ" followed by
             ' a number uses that number instead, so "XYZ7" gets code 7. objAddress.T_UNIT_CODE
-            ' keeps the maximum, not the saved code.
+            ' takes the saved code.
             If objAddress.T_UNIT_CODE = 0 Then
 
                 objAddress.T_UNIT_CODE = obj_DataAccess.GetMaxID(TABLE_NAME, "unit_code")
@@ -104,6 +104,7 @@ Public Class BLogic_Mst_Unit
                 Else
                     Row("unit_code") = V_UNIT_CODE_Dig
                 End If
+                objAddress.T_UNIT_CODE = Row("unit_code")
 
                 ' Only new rows are added. An existing row was changed in place.
                 Table.Rows.Add(Row)

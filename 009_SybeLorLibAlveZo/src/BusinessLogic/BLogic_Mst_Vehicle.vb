@@ -73,9 +73,9 @@ Namespace BusinessLogic
                 ' There is no name prefix rule here. A new vehicle always gets the highest code
                 ' plus one, so 9 becomes 10.
                 If objAddress.T_MST_CODE = 0 Then
-                    ' The object is left with the highest code, not the stored code.
-                    objAddress.T_MST_CODE = da.GetMaxID(TABLE_NAME, "mst_code")
-                    dr("mst_code") = objAddress.T_MST_CODE + 1
+                    ' The object takes the stored code.
+                    objAddress.T_MST_CODE = da.GetMaxID(TABLE_NAME, "mst_code") + 1
+                    dr("mst_code") = objAddress.T_MST_CODE
                     ' Only a new row is added. An edited row is already in dt.
                     dt.Rows.Add(dr)
                 End If
