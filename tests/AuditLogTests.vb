@@ -95,5 +95,8 @@ Public Class AuditLogTests
         ' The deleted bill is logged once, under the next number.
         Assert.Equal("DEL", Logged("R_LOGMAIN", "UNQ_ENTNO = 2", "ENTRY_TYPE"))
         Assert.Equal(2, Count("R_LOGDETAIL", "UNQ_ENTNO = 2 AND ENTRY_TYPE = 'DEL'"))
+        ' An edit that gives only new lines logs them.
+        Assert.Equal(1, New BLogic_RSales().SaveData_ROLL(oldMain, newMain, Nothing, newLines, "SALES", "ADMIN", "EDIT"))
+        Assert.Equal(2, Count("R_LOGDETAIL", "UNQ_ENTNO = 3 AND ENTRY_TYPE = 'NEW'"))
     End Sub
 End Class

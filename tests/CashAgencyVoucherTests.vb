@@ -67,7 +67,7 @@ Public Class CashAgencyVoucherTests
         Db.Execute("INSERT INTO T_TRANDATA (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', 301, 0, 'P')", Co)
         Db.Execute("DELETE FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 302", Co)
         Db.Execute("INSERT INTO T_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, PEND) VALUES (@p0, '1SL', 302, 'P')", Co)
-        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=301;col_invno=S1;col_adj=600;col_pm1=-;col_amt1=10",
+        Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=301;col_invno=S1;col_adj=600;col_pm1=-;col_amt1=10;col_pm5=-;col_amt5=7",
                      "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=302;col_invno=S2;col_adj=400")
         Dim o As New Obj_T_Cash_Mn With {.T_SRAL_NO = 5, .T_NCSRAL_NO = "R5", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2,
             .T_REC_DATE = "10/05/2024", .T_REC_AMT = 1000, .T_ACC_BILL = "B", .T_CHQ_DATE = "10/05/2024", .T_RT_DATE = "10/05/2024"}
@@ -78,6 +78,8 @@ Public Class CashAgencyVoucherTests
         Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO < 4", Co, n))
         Assert.Equal(1000D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
         Assert.Equal(10D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 2", Co, n)))
+        ' the fifth add/less goes to the fifth account passed in (25)
+        Assert.Equal(25, Db.Scalar("SELECT TR_CODE FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 10", Co, n))
         Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = 301", Co))
         Assert.Equal("C", Db.Scalar("SELECT PEND FROM T_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = 302", Co))
 
@@ -87,7 +89,7 @@ Public Class CashAgencyVoucherTests
         back.T_REC_AMT = 900
         Assert.Equal(1, b.SaveData_ROLL(back, g, Nothing, 2, "R", "F", 21, 22, 23, 24, 25, 26, 27, "B", 0))
         Assert.Equal(900D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
-        Assert.Equal(4, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
+        Assert.Equal(6, Db.Scalar("SELECT COUNT(*) FROM T_TRANDATA WHERE CO_PATH = @p0 AND SP_TYPE = '1CB' AND ENT_NO = @p1", Co, n))
 
         ' the cheque comes back: lines and discounts go, the bills are pending again, the pair is reversed as 102 and 103
         back.T_RT_DATE = "20/05/2024"

@@ -98,6 +98,13 @@ Public Class DataAccessTests
         Assert.Single(boxes.Texts)
         boxes.Texts.Clear()
         Assert.Equal("NORTH", Db.Scalar("SELECT AREA_NAME FROM MST_AREA WHERE CO_PATH = 'T9DA' AND AREA_CODE = 1"))
+        ' Statements run between BeginTransaction and CommitTransaction are all kept.
+        Dim da As New DataAccess()
+        da.BeginTransaction()
+        Assert.Equal(1, da.ExecuteNonQuery("UPDATE MST_AREA SET NOTE2 = 'T' WHERE CO_PATH = 'T9DA' AND AREA_CODE = 1", Nothing))
+        Assert.Equal(1, da.ExecuteNonQuery("UPDATE MST_AREA SET NOTE2 = 'T' WHERE CO_PATH = 'T9DA' AND AREA_CODE = 2", Nothing))
+        da.CommitTransaction()
+        Assert.Equal(2, CInt(Db.Scalar("SELECT COUNT(*) FROM MST_AREA WHERE CO_PATH = 'T9DA' AND NOTE2 = 'T'")))
     End Sub
 
     <Fact>

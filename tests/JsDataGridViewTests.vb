@@ -22,6 +22,10 @@ Public Class JsDataGridViewTests
             Assert.Equal(New Point(1, 0), At(g))
             Press(f, Keys.Enter)
             Assert.Equal(New Point(0, 1), At(g))
+            ' With no current cell, Enter is left to the grid.
+            g.Rows.Clear()
+            Press(f, Keys.Enter)
+            Assert.Null(g.CurrentCell)
         End Using
     End Sub
 

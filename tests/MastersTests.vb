@@ -58,9 +58,12 @@ Public Class MastersTests
     Public Sub MasterInsertsWithTheNextCodeEditsKeepingItAndReadsBack(cls$, table$, key$, name$, source$, extra$, xyz As Boolean)
         Dim b = Logic(cls), m = MaxCode(b, table, key)
         Try
-            Assert.Equal(1, Save(b, key, name, extra, 0, "FIRST"))
+            Dim first As Object = Nothing
+            Assert.Equal(1, Save(b, key, name, extra, 0, "FIRST", first))
             Assert.Equal(1, Save(b, key, name, extra, 0, "SECOND"))
-            Assert.Equal(1, Save(b, key, name, extra, m + 1, "FIRST EDITED"))
+            ' The first object, edited and saved again, edits its own record.
+            first.GetType().GetField("T_" & name).SetValue(first, "FIRST EDITED")
+            Assert.Equal(1, b.SaveDataObj(first))
             Dim got = Read(b, source, key, m + 1)
             Assert.Equal({CStr(m + 1), "FIRST EDITED"}, {CStr(Field(got, key)), Field(got, name)})
             Assert.Equal("SECOND", Field(Read(b, source, key, m + 2), name))
@@ -155,6 +158,9 @@ Public Class MastersTests
         Assert.Equal(1, b.SaveData_ROLL(rate, Grid({14, 7.25}, {15, 8})))
         Assert.Equal("1,14,7.25;2,15,8", Rows("MST_RATE_DATEWISE", "ENT_NO = 5 ORDER BY SR_NO", "SR_NO", "ITEM_CODE", "IT_RATE"))
         Assert.Equal(New Date(2024, 4, 15), CDate(Db.Scalar("SELECT MIN(DATE) FROM MST_RATE_DATEWISE WHERE CO_PATH = @p0 AND ENT_NO = 5", "T10")))
+        ' Every line removed, only the empty new line is left: the entry's rates are cleared.
+        Assert.Equal(1, b.SaveData_ROLL(rate, Grid()))
+        Assert.Equal("", Rows("MST_RATE_DATEWISE", "ENT_NO = 5", "SR_NO"))
         Assert.Empty(Boxes.Texts)
     End Sub
 
@@ -208,8 +214,8 @@ Public Class MastersTests
     End Function
 
     ''' <summary>Fills a new object of the type SaveDataObj takes, as the screen would, and saves it.</summary>
-    Private Shared Function Save(b As Object, key$, name$, extra$, code As Integer, text$) As Integer
-        Dim o = Activator.CreateInstance(b.GetType().GetMethod("SaveDataObj").GetParameters()(0).ParameterType)
+    Private Shared Function Save(b As Object, key$, name$, extra$, code As Integer, text$, Optional ByRef o As Object = Nothing) As Integer
+        o = Activator.CreateInstance(b.GetType().GetMethod("SaveDataObj").GetParameters()(0).ParameterType)
         For Each pair In (extra & ";T_" & key & "=" & code & ";T_" & name & "=" & text).Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
             Dim f = o.GetType().GetField(pair.Split("="c)(0))
             f.SetValue(o, Convert.ChangeType(pair.Split("="c)(1), f.FieldType))

@@ -173,7 +173,7 @@ Public Class ProductionStockTests
         Assert.Equal("1,15_1A,D1,ADMIN,;3,15_3A,D2,ADMIN,", Rows("I_EMB_INWARD", "SRNO, NCVOUNO, DESIGNNO, CREATED_BY, LASTYEAR", "ENT_NO = @p1 ORDER BY SRNO", n))
         got.T_Remark1 = "EDITED" : got.T_MODIFY_BY = "CHECKER" : got.T_MODIFY_TIME = "16/04/2024 11:00:00"
         Assert.Equal(1, b.SaveDataObj(got, Grid(EmbCols, "ColSrNo=1;ColDesignNo=D1;ColQty=70;ColStatus=P"), 2, 1, "MULTI"))
-        Assert.Equal("1,EDITED,CHECKER,LAST", Rows("I_EMB_INWARD", "SRNO, REMARK1, MODIFY_BY, LASTYEAR", "ENT_NO = @p1", n))
+        Assert.Equal("1,EDITED,CHECKER,ADMIN,LAST", Rows("I_EMB_INWARD", "SRNO, REMARK1, MODIFY_BY, CREATED_BY, LASTYEAR", "ENT_NO = @p1", n))
         Assert.Equal(1, b.DataDelete_ROLL(n))
         Assert.Null(b.GetDataObj("VW_I_EMB_INWARD", "ENT_NO = " & n))
         Assert.Empty(Boxes.Texts)
@@ -239,14 +239,14 @@ Public Class ProductionStockTests
 
     <Fact>
     Public Sub SalesChallanSavesLinesReadsBackEditsAndDeletes()
-        Dim b As New BLogic_I_Sl_Challan(), n = NextNo("I_SL_CHALLAN")
-        Assert.Equal(1, b.SaveData_ROLL(Challan(), Grid(ChallanCols, "col_item_cd=11010;col_pcs=2;col_qty=80;col_rem1=RED;Col_stk_cp=P",
+        Dim b As New BLogic_I_Sl_Challan(), n = NextNo("I_SL_CHALLAN"), o = Challan()
+        Assert.Equal(1, b.SaveData_ROLL(o, Grid(ChallanCols, "col_item_cd=11010;col_pcs=2;col_qty=80;col_rem1=RED;Col_stk_cp=P",
                                                                    "col_item_cd=11011;col_pcs=1;col_qty=40;col_rem1=BLUE;Col_stk_cp=P"), Nothing, 1))
         Dim got = b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n)
         Assert.Equal(New Object() {n, "SC1", 118.5D, 11002}, {got.T_ENT_NO, got.T_NCCHLN_NO, got.T_TO_QTY1, got.T_AC_CODE})
         Assert.Equal("1,SL,11010,RED,SC1,P;2,SL,11011,BLUE,SC1,P", Rows("I_SL_CH_IT", "SR_NO, TR_TYPE, ITEM_CODE, IT_DISC1, NCCHLN_NO, STOCK_CP", "ENT_NO = @p1 ORDER BY SR_NO", n))
-        got.T_REMARK_1 = "EDITED"
-        Assert.Equal(1, b.SaveData_ROLL(got, Grid(ChallanCols, "col_item_cd=11012;col_qty=80;Col_stk_cp=P"), Nothing, 2))
+        o.T_REMARK_1 = "EDITED"
+        Assert.Equal(1, b.SaveData_ROLL(o, Grid(ChallanCols, "col_item_cd=11012;col_qty=80;Col_stk_cp=P"), Nothing, 2))
         Assert.Equal("EDITED", b.GetDataObj("VW_I_SL_CHALLAN", "ENT_NO = " & n).T_REMARK_1)
         Assert.Equal("1,11012", Rows("I_SL_CH_IT", "SR_NO, ITEM_CODE", "ENT_NO = @p1", n))
         Assert.Equal(1, b.DataDelete_ROLL(n))
