@@ -93,7 +93,6 @@ Public Class BLogic_RIssue
 
     End Sub
     Private Sub MainDataSave(ByRef P_SetDataTable As Object, ByVal P_GetDataTable As Object, ByVal P_Entry_Type As Object)
-        Dim RtNumcnt As Integer
         Dim DRow As DataRow
         Dim Obj_DataAccess As New DataAccess
         DRow = P_SetDataTable.NewRow
@@ -124,9 +123,6 @@ Public Class BLogic_RIssue
         DRow("JOB_RATE") = P_GetDataTable.Rows(0).Item("JOB_RATE")
 
         P_SetDataTable.Rows.Add(DRow)
-
-        RtNumcnt = P_SetDataTable.Rows.Count
-        RtNumcnt = RtNumcnt
     End Sub
 
 
