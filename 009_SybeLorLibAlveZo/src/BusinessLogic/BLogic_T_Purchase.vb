@@ -1437,7 +1437,6 @@ Public Class BLogic_T_Purchase
         Try
             cmd.Transaction = tran
             cmd.Parameters.AddWithValue("@ent_no", If(P_EntNo, DBNull.Value))
-            ''STEP 4: Write Your Delete Statement
 
             cmd.CommandText = "delete from " & TABLE_NAME_DTL_QTY & " where " & EltaNex.EltaNex.ccc_co_query & " and ent_no=@ent_no"
             cmd.ExecuteNonQuery()
