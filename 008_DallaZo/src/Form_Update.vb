@@ -26,7 +26,7 @@ Public Class Form_Update
     Next d
     cbo_drive_list.Text = "D:\"
     ' The first three characters of the executable path are its drive root, such as "C:\".
-    Dim ExeDrive As String = (System.Windows.Forms.Application.ExecutablePath.ToString.Substring(0, 3))
+    Dim ExeDrive As String = System.Windows.Forms.Application.ExecutablePath.Substring(0, 3)
     cbo_drive_list.Text = ExeDrive
     GetDirectoryInSelectedDrive(Me.cbo_drive_list.Text)
     btn_Update.Visible = False
@@ -88,7 +88,7 @@ Public Class Form_Update
   Private Sub txt_password_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_password.KeyDown
     If e.KeyCode = Keys.Enter Then
       ' The comparison ignores case, and the Update button stays hidden until it matches.
-      If txt_password.Text.ToString.ToUpper = "CHANGEME" Then
+      If txt_password.Text.ToUpper = "CHANGEME" Then
         btn_Update.Visible = True
         btn_Update.Focus()
       Else
@@ -110,15 +110,15 @@ Public Class Form_Update
     For Each arrinf1 In arrinf
       Try
         ' Names shorter than 10 characters are skipped so that Substring(0, 10) cannot throw.
-        If Not arrinf1.Name.ToString.Length < 10 Then
-          If (arrinf1.Name.ToString.Substring(0, 10).ToString.ToUpper = "JSMACCOUNT") Then
+        If Not arrinf1.Name.Length < 10 Then
+          If arrinf1.Name.Substring(0, 10).ToUpper = "JSMACCOUNT" Then
             If Not arrinf1.Name.ToUpper = "JSMACCOUNT_V7" Then
               Cbo_ApplicationFolder.Items.Add(arrinf1.Name)
             End If
           End If
         End If
       Catch ex As Exception
-        MsgBox(ex.Message.ToString)
+        MsgBox(ex.Message)
       End Try
     Next
     If Cbo_ApplicationFolder.Items.Count >= 1 Then
@@ -133,7 +133,6 @@ Public Class Form_Update
   Private Sub GetDirectoryDATA(ByVal PDrive As String, ByVal PFolder As String)
     Try
     Dim DirInfo As New System.IO.DirectoryInfo(cbo_drive_list.Text + PFolder)
-    Dim Str1 As String
     ' Checked means the folder has no ExeFiles subdirectory, so the update is copied straight into
     ' the folder root.
     Chk_PenDrive.Checked = True
@@ -141,7 +140,6 @@ Public Class Form_Update
     For Each d As System.IO.DirectoryInfo In DirInfo.GetDirectories("ExeFiles")
       Chk_PenDrive.Checked = False
       Chk_PenDrive.BackColor = Color.Transparent
-      Str1 = d.Name
     Next
     Catch ex As Exception
       MsgBox(ex.Message)

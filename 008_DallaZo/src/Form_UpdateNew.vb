@@ -23,7 +23,6 @@ Public Class Form_UpdateNew
     Private Sub Form_UpdateNew_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim FileDrive As String
         Dim PDrive As String
-        Dim pfile As String
         Dim ExePath As String = ""
         Dim Folder As String = ""
         Dim ListDrives() As String
@@ -32,7 +31,7 @@ Public Class Form_UpdateNew
             cbo_drive_list.Items.Add(FileDrive)
         Next
         cbo_drive_list.Text = "D:\"
-        ExePath = System.Windows.Forms.Application.ExecutablePath.ToString.Substring(0, 3)
+        ExePath = System.Windows.Forms.Application.ExecutablePath.Substring(0, 3)
         ' Strips the 3-character drive root, then below drops the last 15 characters of the path;
         ' a path shorter than 18 characters makes that Substring throw.
         Folder = System.Windows.Forms.Application.ExecutablePath.Substring(3, System.Windows.Forms.Application.ExecutablePath.Length - 3)
@@ -62,8 +61,6 @@ Public Class Form_UpdateNew
                 btn_Update.Enabled = True
                 Exit Sub
             End If
-            Dim ExePath As String = Now.Date.ToString.Substring(0, 2) + "exe"
-            Dim ReportsExePath As String = Now.Date.ToString.Substring(0, 2) + "reports"
             If Chk_PenDrive.Checked = False Then
                 ' The True argument waits for xcopy to finish, so the next copy and the success
                 ' message come only after it; /Y overwrites without asking.
@@ -87,7 +84,7 @@ Public Class Form_UpdateNew
     Private Sub txt_password_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_password.KeyDown
         If e.KeyCode = Keys.Enter Then
             ' The typed text is upper-cased, so the password matches in any letter case.
-            If txt_password.Text.ToString.ToUpper = "LRL007" Then
+            If txt_password.Text.ToUpper = "LRL007" Then
                 btn_Update.Visible = True
                 btn_Update.Focus()
             Else
@@ -104,7 +101,7 @@ Public Class Form_UpdateNew
         Try
             aryDi = di.GetDirectories()
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
             Exit Sub
         End Try
         Dim dra As System.IO.DirectoryInfo
@@ -114,17 +111,16 @@ Public Class Form_UpdateNew
             Try
                 ' Names shorter than 10 characters are skipped here because Substring(0, 10) would
                 ' throw on them.
-                If dra.Name.ToString.Length >= 10 Then
-                    If dra.Name.ToString.Substring(0, 10).ToString.ToUpper = "JSMACCOUNT" Then
-                        Dim pchk As Boolean = dra.Name.ToUpper <> "JSMACCOUNT_V7"
-                        If pchk = True Then
+                If dra.Name.Length >= 10 Then
+                    If dra.Name.Substring(0, 10).ToUpper = "JSMACCOUNT" Then
+                        If dra.Name.ToUpper <> "JSMACCOUNT_V7" Then
                             Cbo_ApplicationFolder.Items.Add(dra.Name)
                         End If
 
                     End If
                 End If
             Catch ex As Exception
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
             End Try
 
         Next
@@ -160,7 +156,6 @@ Public Class Form_UpdateNew
             Chk_PenDrive.Checked = False
             Chk_PenDrive.BackColor = Color.Transparent
 
-            PCDrive = dra.Name
         Next
     End Sub
 
