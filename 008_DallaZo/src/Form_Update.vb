@@ -132,15 +132,15 @@ Public Class Form_Update
 
   Private Sub GetDirectoryDATA(ByVal PDrive As String, ByVal PFolder As String)
     Try
-    Dim DirInfo As New System.IO.DirectoryInfo(cbo_drive_list.Text + PFolder)
-    ' Checked means the folder has no ExeFiles subdirectory, so the update is copied straight into
-    ' the folder root.
-    Chk_PenDrive.Checked = True
-    Chk_PenDrive.BackColor = Color.Yellow
-    For Each d As System.IO.DirectoryInfo In DirInfo.GetDirectories("ExeFiles")
-      Chk_PenDrive.Checked = False
-      Chk_PenDrive.BackColor = Color.Transparent
-    Next
+      Dim DirInfo As New System.IO.DirectoryInfo(cbo_drive_list.Text + PFolder)
+      ' Checked means the folder has no ExeFiles subdirectory, so the update is copied straight into
+      ' the folder root.
+      Chk_PenDrive.Checked = True
+      Chk_PenDrive.BackColor = Color.Yellow
+      For Each d As System.IO.DirectoryInfo In DirInfo.GetDirectories("ExeFiles")
+        Chk_PenDrive.Checked = False
+        Chk_PenDrive.BackColor = Color.Transparent
+      Next
     Catch ex As Exception
       MsgBox(ex.Message)
     End Try
