@@ -40,10 +40,7 @@ Public Class DataAccess
             End Using
 
         Finally
-            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-                JS_Zconn.Close()
-                JS_Zconn = Nothing
-            End If
+            CloseUnlessInTransaction()
         End Try
     End Sub
     Public Sub FillDataSet_Evraro_Setting(ByVal v_ds As DataSet, ByVal P_Table As String, ByVal cmdText As String, ByVal cmdParms As SqlParameter())
@@ -102,10 +99,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-                JS_Zconn.Close()
-                JS_Zconn = Nothing
-            End If
+            CloseUnlessInTransaction()
         End Try
     End Function
     Public Function GetDataByReader_SP_Parameters(ByVal cmdText As String, ByVal cmdParms As SqlParameter()) As DataTable
@@ -132,10 +126,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-                JS_Zconn.Close()
-                JS_Zconn = Nothing
-            End If
+            CloseUnlessInTransaction()
         End Try
     End Function
     Public Function GetDataByReader_ByWhere(ByVal cmdText As String, ByVal CmdWhere As String, ByVal cmdParms As SqlParameter()) As DataTable
@@ -162,10 +153,7 @@ Public Class DataAccess
                 End Using
             End Using
         Finally
-            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-                JS_Zconn.Close()
-                JS_Zconn = Nothing
-            End If
+            CloseUnlessInTransaction()
         End Try
     End Function
     Public Function GetDataByReader_Setting_Database(ByVal cmdText As String, Optional ByVal cmdParms As SqlParameter() = Nothing) As DataTable
@@ -221,10 +209,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			MsgBox(ex.Message)
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Sub
 	Public Sub DataTableUpdate_Ac_Main(ByVal cmdText As String, ByVal v_dt As DataTable)
@@ -248,10 +233,7 @@ Public Class DataAccess
 		Catch ex As Exception
 
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Sub
 
@@ -278,10 +260,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			MsgBox(ex.Message)
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Sub
 
@@ -305,10 +284,7 @@ Public Class DataAccess
     Catch ex As Exception
       MsgBox(ex.Message)
     Finally
-      If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-        JS_Zconn.Close()
-        JS_Zconn = Nothing
-      End If
+      CloseUnlessInTransaction()
     End Try
     End Sub
 
@@ -339,10 +315,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return 0
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Function
 
@@ -373,10 +346,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return New String() {0, ex.Message}
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Function
 
@@ -407,10 +377,7 @@ Public Class DataAccess
 		Catch ex As Exception
 			Return New String() {0, ex.Message}
 		Finally
-			If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-				JS_Zconn.Close()
-				JS_Zconn = Nothing
-			End If
+			CloseUnlessInTransaction()
 		End Try
 	End Function
 
@@ -441,10 +408,7 @@ Public Class DataAccess
         Catch ex As Exception
           MsgBox(ex.Message)
     Finally
-      If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-        JS_Zconn.Close()
-        JS_Zconn = Nothing
-      End If
+      CloseUnlessInTransaction()
         End Try
     End Function
 
@@ -472,10 +436,7 @@ Public Class DataAccess
                 Return v_return
             End Using
         Finally
-            If JS_Zconn IsNot Nothing AndAlso (JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing) Then
-                JS_Zconn.Close()
-                JS_Zconn = Nothing
-            End If
+            CloseUnlessInTransaction()
         End Try
 
     End Function
@@ -485,6 +446,12 @@ Public Class DataAccess
             JS_Zconn.Close()
             JS_Zconn = Nothing
         End If
+    End Sub
+
+    ' An open transaction keeps the shared connection it runs on until it is committed or rolled
+    ' back; a finished one has no connection left.
+    Private Sub CloseUnlessInTransaction()
+        If JS_Ztxn Is Nothing OrElse JS_Ztxn.Connection Is Nothing Then CloseConnection()
     End Sub
 
     Public Sub BeginTransaction()
