@@ -35,7 +35,7 @@ Public Class EltaNexDbTests
         Rows("INSERT INTO T_CASH_RPD (CO_PATH, ENT_NO, NO_SR, SP_TYPE, XX_ENT, ADJUST, STATUS) VALUES (@p0, @p1, 1, 'S', @p2, @p3, @p4)",
              {"T8", 3, 21, 1500D, "P"}, {"T8", 4, 23, 800D, "F"}, {"T8X", 9, 22, 100D, "P"})
         Rows("INSERT INTO J_LOGIN_DT (USER_CODE, MN_ADD, MN_DEL, MN_EDIT, MN_FIND) VALUES (@p0, @p1, @p2, @p3, @p4)",
-             {8001, 1, 0, 1, 1}, {8002, 0, 1, 0, 0})
+             {8001, 1, 0, 1, 1}, {8002, 0, 1, 0, 0}, {8003, 1, DBNull.Value, 1, 1})
         Boxes.Texts.Clear()
     End Sub
 
@@ -99,10 +99,10 @@ Public Class EltaNexDbTests
         ' New, edit, delete, then find with first, last, previous and next.
         Assert.Equal({True, True, False, True, True, True, True, True}, ButtonsShownFor(8001))
         Assert.Equal({False, False, True, False, False, False, False, False}, ButtonsShownFor(8002))
+        ' An empty flag, or no rights row at all, gives no right.
+        Assert.Equal({True, True, False, True, True, True, True, True}, ButtonsShownFor(8003))
+        Assert.Equal({False, False, False, False, False, False, False, False}, ButtonsShownFor(8999))
         Assert.Empty(Boxes.Texts)
-        ' A user without a rights row keeps every button, after a message.
-        Assert.Equal({True, True, True, True, True, True, True, True}, ButtonsShownFor(8999))
-        Assert.Single(Boxes.Texts)
     End Sub
 
     <Fact>

@@ -233,11 +233,11 @@ Public Class EltaNex
             Login_Cmd = New SqlCommand("select * from J_login_dt where user_code = @user_code", Evraro_cn)
             Login_Cmd.Parameters.AddWithValue("@user_code", xtmp_l_id)
             Login_Read = Login_Cmd.ExecuteReader()
-            Login_Read.Read()
-            If Login_Read("mn_add") = 0 Then xt_btn_new.Visible = False
-            If Login_Read("mn_edit") = 0 Then xt_btn_edit.Visible = False
-            If Login_Read("mn_del") = 0 Then xt_btn_del.Visible = False
-            If Login_Read("mn_find") = 0 Then xt_btn_Find.Visible = False : xt_btn_Fst.Visible = False : xt_btn_Lst.Visible = False : xt_btn_Prv.Visible = False : xt_btn_Nxt.Visible = False
+            Dim Has_Rights As Boolean = Login_Read.Read()
+            If Not Has_Rights OrElse Val(Login_Read("mn_add").ToString) = 0 Then xt_btn_new.Visible = False
+            If Not Has_Rights OrElse Val(Login_Read("mn_edit").ToString) = 0 Then xt_btn_edit.Visible = False
+            If Not Has_Rights OrElse Val(Login_Read("mn_del").ToString) = 0 Then xt_btn_del.Visible = False
+            If Not Has_Rights OrElse Val(Login_Read("mn_find").ToString) = 0 Then xt_btn_Find.Visible = False : xt_btn_Fst.Visible = False : xt_btn_Lst.Visible = False : xt_btn_Prv.Visible = False : xt_btn_Nxt.Visible = False
             Login_Read.Close()
             Login_Cmd.Dispose()
         Catch ex As Exception
