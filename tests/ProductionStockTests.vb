@@ -217,12 +217,12 @@ Public Class ProductionStockTests
         Dim b As New BLogic_I_Job_Rec(), n = NextNo("I_JOB_REC")
         Dim o As New Obj_I_Job_Rec With {.T_TR_CODE = 11001, .T_NCBILL_NO = "R1", .T_BILL_DATE = "15/04/2024", .T_AC_CODE = 11002, .T_TO_PCS = 16,
             .T_SUB_TOT = 1000, .T_TDS_PER = 1, .T_TDS_AMT = 10, .T_NET_TOT = 990, .T_SGC = "G"}
-        Assert.Equal(1, b.SaveDataObj(o, Grid("col_item_cd col_pcs", "col_item_cd=11010", "col_item_cd=11011"), 1))
+        Assert.Equal(1, b.SaveDataObj(o, Grid("col_item_cd col_pcs col_qty col_rate col_amt", "col_item_cd=11010;col_pcs=8;col_qty=40;col_rate=5;col_amt=200", "col_item_cd=11011"), 1))
         Dim got = b.GetDataObj("I_JOB_REC", "ENT_NO = " & n)
         Assert.Equal(New Object() {"R1", 16, 990D, 10D, "G"}, {got.T_NCBILL_NO, got.T_TO_PCS, got.T_NET_TOT, got.T_TDS_AMT, got.T_SGC})
-        Assert.Equal("1;2", Rows("I_JOB_IT", "SR_NO", "ENT_NO = @p1 ORDER BY SR_NO", n))
+        Assert.Equal("1,11010,8.00,40.000,5.00,200.00;2,11011,0.00,0.000,0.00,0.00", Rows("I_JOB_IT", "SR_NO, ITEM_CODE, IT_PCS, REC_QTY, IT_RATE, IT_AMOUNT", "ENT_NO = @p1 ORDER BY SR_NO", n))
         got.T_NET_TOT = 980
-        Assert.Equal(1, b.SaveDataObj(got, Grid("col_item_cd col_pcs", "col_item_cd=11010", "col_item_cd=11011", "col_item_cd=11012"), 2))
+        Assert.Equal(1, b.SaveDataObj(got, Grid("col_item_cd col_pcs col_qty col_rate col_amt", "col_item_cd=11010", "col_item_cd=11011", "col_item_cd=11012"), 2))
         Assert.Equal(980D, b.GetDataObj("I_JOB_REC", "ENT_NO = " & n).T_NET_TOT)
         Assert.Equal("1;2;3", Rows("I_JOB_IT", "SR_NO", "ENT_NO = @p1 ORDER BY SR_NO", n))
         Assert.Equal(1, b.DataDelete_ROLL(n))
