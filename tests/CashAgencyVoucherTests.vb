@@ -260,16 +260,16 @@ Public Class CashAgencyVoucherTests
         Dim k = If(ledger = "T_TRANDATA", 330, 340)
         For Each q In {"DELETE FROM " & ledger & " WHERE CO_PATH = @p0 AND ENT_NO IN (@p1, @p1 + 3)", "DELETE FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1",
                        "DELETE FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = @p1 + 2", "DELETE FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1 + 3",
-                       "INSERT INTO " & ledger & " (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1SL', @p1, 0, 'P')",
+                       "INSERT INTO " & ledger & " (CO_PATH, SP_TYPE, ENT_NO, SR_NO, PEND) VALUES (@p0, '1PU', @p1, 0, 'P')",
                        "INSERT INTO T_AGENCY (CO_PATH, ENT_NO, OPEN_CLOSE) VALUES (@p0, @p1, 'P')",
                        "INSERT INTO T_AGENCY_OS_BILL (CO_PATH, SP_TYPE, ENT_NO, OPEN_CLOSE, PEND) VALUES (@p0, '1SL', @p1 + 2, 'P', 'P')",
                        "INSERT INTO T_AGENCY_CASH_MN (CO_PATH, ENT_NO, TO_ADJUSTED_ENTNO, LOCK_ENTRY) VALUES (@p0, @p1 + 3, 0, '')",
                        "INSERT INTO " & ledger & " (CO_PATH, SP_TYPE, ENT_NO, SR_NO, ACC_PAY) VALUES (@p0, '1VOU', @p1 + 3, 0, 'A')"}
             Db.Execute(q, Co, k)
         Next
-        Dim g = Grid(CashCols, $"col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent={k};Col_CloseBill=C;col_adj=500;col_pm1=-;col_amt1=5",
+        Dim g = Grid(CashCols, $"col_cp=C;col_nw_old=N;col_sp_type=1PU;col_xx_ent={k};Col_CloseBill=C;col_adj=500;col_pm1=-;col_amt1=5",
                      $"col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent={k + 2};Col_CloseBill=C;col_adj=300",
-                     $"col_nw_old=;col_sp_type=1VOU;col_xx_ent={k + 3};Col_From_Adjusted_EntNo={k + 3};col_adj=-200")
+                     $"col_nw_old=;col_sp_type=1VOU;Col_From_Adjusted_EntNo={k + 3};col_adj=-200")
         Dim chq = Grid(ChqCols, "col_chqno=211;col_chqamt=600;col_chqbank=SBI")
         Dim o As New Obj_T_Agency_Cash_Mn With {.T_SRAL_NO = 4, .T_NCSRAL_NO = "V4", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2, .T_SUP_CODE = 3,
             .T_REC_DATE = "15/05/2024", .T_REC_AMT = 600, .T_ACC_BILL = "B", .T_CHQ_DATE = "15/05/2024", .T_RT_DATE = "15/05/2024", .T_COMMI_DATE = "  /  /",
@@ -279,7 +279,7 @@ Public Class CashAgencyVoucherTests
         Assert.Equal(1, b.SaveData_ROLL(o, g, Nothing, 1, "R", 21, 22, 23, 24, 25, 26, 27, 28, "", 0, 0, chq))
         Assert.Equal(3, Db.Scalar("SELECT COUNT(*) FROM T_AGENCY_CASH_RPD WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
         Assert.Equal(600D, CDec(Db.Scalar("SELECT CR_AMOUNT FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1 AND SR_NO = 0", Co, n)))
-        Assert.Equal("C C C", Db.Scalar("SELECT PEND FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1SL' AND ENT_NO = @p1", Co, k) & " " &
+        Assert.Equal("C C C", Db.Scalar("SELECT PEND FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1PU' AND ENT_NO = @p1", Co, k) & " " &
                      Db.Scalar("SELECT OPEN_CLOSE FROM T_AGENCY WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, k) & " " &
                      Db.Scalar("SELECT OPEN_CLOSE FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, k + 2))
         Assert.Equal(n & " YES X", Db.Scalar("SELECT TO_ADJUSTED_ENTNO FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, k + 3) & " " &
@@ -299,6 +299,7 @@ Public Class CashAgencyVoucherTests
         Assert.Equal(1, b.Cheq_Return_Data(n, g, "R", ret))
         Assert.Equal(True, Db.Scalar("SELECT CHQ_RETURN FROM T_AGENCY_CASH_MN WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, n))
         Assert.Equal(650D, CDec(Db.Scalar("SELECT DR_AMOUNT FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1 AND SR_NO = 102 AND ACC_PAY = 'X'", Co, n)))
+        Assert.Equal(0D, CDec(Db.Scalar("SELECT SUM(DR_AMOUNT - CR_AMOUNT) FROM " & ledger & " WHERE CO_PATH = @p0 AND SP_TYPE = '1VOU' AND ENT_NO = @p1 AND SR_NO IN (102, 103)", Co, n)))
         Assert.Equal("P", Db.Scalar("SELECT PEND FROM T_AGENCY_OS_BILL WHERE CO_PATH = @p0 AND ENT_NO = @p1", Co, k + 2))
 
         ' delete opens the bills and unlocks the earlier voucher in T_AGENCY_CASH_MN, its postings payable again

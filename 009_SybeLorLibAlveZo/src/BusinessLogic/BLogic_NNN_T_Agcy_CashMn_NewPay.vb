@@ -832,7 +832,7 @@ Namespace BusinessLogic
                     For i As Integer = 0 To P_Dgv.Rows.Count - 2
                         If P_Dgv.Item("Col_CloseBill", i).Value.ToString = "C" Or P_Dgv.Item("Col_CloseBill", i).Value.ToString = "P" Then
                             If P_Dgv.Item("col_nw_old", i).Value = "N" Then
-                                If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1SL" Then
+                                If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1SL" Or P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1PU" Then
                                     requery_From = "T_AGENCY"
                                 End If
                                 SqlCon_Cmd.Parameters.Clear()
@@ -908,25 +908,25 @@ Namespace BusinessLogic
                 For i As Integer = 0 To P_Dgv.Rows.Count - 2
                     tt = P_Dgv.Item("col_sp_type", i).Value.ToString.Trim
 
-                    If Not Val(P_Dgv.Item("col_xx_ent", i).Value) = 0 Then
+                    If Not Val(P_Dgv.Item("Col_From_Adjusted_EntNo", i).Value) = 0 Then
 
                         If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1VOU" Then
-                            SqlCon_Cmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & ""
+                            SqlCon_Cmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", i).Value) & ""
                             SqlCon_Cmd.ExecuteNonQuery()
                             ChkUpdateStatusByAdjust = 1
                         ElseIf P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1JVGST" Then
-                            SqlCon_Cmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & ""
+                            SqlCon_Cmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", i).Value) & ""
                             SqlCon_Cmd.ExecuteNonQuery()
                             ChkUpdateStatusByAdjust = 1
                         ElseIf P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1UNLST" Then
-                            SqlCon_Cmd.CommandText = "update T_AGENCY_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & ""
+                            SqlCon_Cmd.CommandText = "update T_AGENCY_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", i).Value) & ""
                             SqlCon_Cmd.ExecuteNonQuery()
 
                         End If
                         If ChkUpdateStatusByAdjust = 1 Then
                             SqlCon_Cmd.Parameters.Clear()
                             SqlCon_Cmd.Parameters.AddWithValue("@sp_type", "" & P_Dgv.Item("col_sp_type", i).Value)
-                            SqlCon_Cmd.CommandText = "update T_AGENCY_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", i).Value) & " AND SP_TYPE=@sp_type"
+                            SqlCon_Cmd.CommandText = "update T_AGENCY_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", i).Value) & " AND SP_TYPE=@sp_type"
                             SqlCon_Cmd.ExecuteNonQuery()
                             ChkUpdateStatusByAdjust = 0
                         End If
@@ -953,7 +953,7 @@ Namespace BusinessLogic
                     ' as it is.
                     If P_Dgv.Item("Col_CloseBill", i).Value.ToString = "C" Then
                         If P_Dgv.Item("col_nw_old", i).Value = "N" Then
-                            If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1SL" Then
+                            If P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1SL" Or P_Dgv.Item("col_sp_type", i).Value.ToString.Trim = "1PU" Then
                                 requery = "T_AGENCY"
                             End If
 
@@ -1080,8 +1080,8 @@ Namespace BusinessLogic
                         Dtr_TranData_Qry.Item("ent_date") = objAddress.T_RT_DATE
                         Dtr_TranData_Qry.Item("tr_type") = TABLE_TRTYPE
                         ' Return rows use sr_no 102 and 103, above any add/less block, and carry
-                        ' acc_pay 'X'. Both debit REC_AMT, and the account and supplier codes are
-                        ' swapped between them.
+                        ' acc_pay 'X'. They reverse the payment pair: 102 debits and 103 credits
+                        ' REC_AMT, with the account and supplier codes swapped between them.
                         Dtr_TranData_Qry.Item("sr_no") = 102
                         Dtr_TranData_Qry.Item("ncbill_no") = objAddress.T_NCSRAL_NO
                         Dtr_TranData_Qry.Item("tr_code") = objAddress.T_SUP_CODE
@@ -1115,8 +1115,8 @@ Namespace BusinessLogic
                         Dtr_TranData_Qry.Item("ncbill_no") = objAddress.T_NCSRAL_NO
                         Dtr_TranData_Qry.Item("tr_code") = objAddress.T_AC_CODE
                         Dtr_TranData_Qry.Item("ac_code") = objAddress.T_SUP_CODE
-                        Dtr_TranData_Qry.Item("dr_amount") = objAddress.T_REC_AMT
-                        Dtr_TranData_Qry.Item("cr_amount") = 0
+                        Dtr_TranData_Qry.Item("dr_amount") = 0
+                        Dtr_TranData_Qry.Item("cr_amount") = objAddress.T_REC_AMT
                         Dtr_TranData_Qry.Item("remark_1") = objAddress.T_REMARK_1
                         Dtr_TranData_Qry.Item("remark_2") = objAddress.T_REMARK_2
                         Dtr_TranData_Qry.Item("acc_pay") = "X"

@@ -856,12 +856,12 @@ Public Class BLogic_T_Agcy_CashMn_NewPay
                 For iRow = 0 To (P_Dgv.Rows.Count - 2)
 
                     ' Only bills marked "C" or "P" in Col_CloseBill have their open_close written.
-                    ' New 1SL bills are updated in T_AGENCY and old bills in T_AGENCY_OS_BILL.
+                    ' New 1SL and 1PU bills are updated in T_AGENCY and old bills in T_AGENCY_OS_BILL.
                     If P_Dgv("Col_CloseBill", iRow).Value.ToString = "C" Or P_Dgv("Col_CloseBill", iRow).Value.ToString = "P" Then
 
                         If P_Dgv("col_nw_old", iRow).Value = "N" Then
 
-                            If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1SL" Then
+                            If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1SL" Or P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1PU" Then
                                 T_Update_For_General = "T_AGENCY"
                             End If
                             TSqlCmd.Parameters.Clear()
@@ -935,22 +935,22 @@ Public Class BLogic_T_Agcy_CashMn_NewPay
             Dim Flag_Unpaid As Integer = 0
             Dim Sp_Table_Name As String = ""
             Dim iRow As Integer
-            ' For each grid row with a nonzero col_xx_ent, clears the adjustment link on the entry
-            ' that number points to. The type in col_sp_type picks T_AGENCY_CASH_MN, T_JV_GST or
-            ' T_AGENCY_UNADJUST.
+            ' For each grid row with a nonzero Col_From_Adjusted_EntNo, clears the adjustment link
+            ' that the save set on the entry that number points to. The type in col_sp_type picks
+            ' T_AGENCY_CASH_MN, T_JV_GST or T_AGENCY_UNADJUST.
             For iRow = 0 To (P_Dgv.Rows.Count - 2)
                 Xx_SpType = P_Dgv("col_sp_type", iRow).Value.ToString.Trim
-                If Val(P_Dgv("col_xx_ent", iRow).Value) <> 0 Then
+                If Val(P_Dgv("Col_From_Adjusted_EntNo", iRow).Value) <> 0 Then
                     If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1VOU" Then
-                        TSqlCmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
+                        TSqlCmd.CommandText = "update T_AGENCY_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("Col_From_Adjusted_EntNo", iRow).Value) & ""
                         TSqlCmd.ExecuteNonQuery()
                         Flag_Unpaid = 1
                     ElseIf P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1JVGST" Then
-                        TSqlCmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
+                        TSqlCmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("Col_From_Adjusted_EntNo", iRow).Value) & ""
                         TSqlCmd.ExecuteNonQuery()
                         Flag_Unpaid = 1
                     ElseIf P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1UNLST" Then
-                        TSqlCmd.CommandText = "update T_AGENCY_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
+                        TSqlCmd.CommandText = "update T_AGENCY_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("Col_From_Adjusted_EntNo", iRow).Value) & ""
                         TSqlCmd.ExecuteNonQuery()
                     End If
                     ' Only 1VOU and 1JVGST rows set the flag, so only their ledger rows go back to
@@ -958,7 +958,7 @@ Public Class BLogic_T_Agcy_CashMn_NewPay
                     If Flag_Unpaid = 1 Then
                         TSqlCmd.Parameters.Clear()
                         TSqlCmd.Parameters.AddWithValue("@sp_type", P_Dgv("col_sp_type", iRow).Value & "")
-                        TSqlCmd.CommandText = "update T_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("col_xx_ent", iRow).Value) & " AND SP_TYPE=@sp_type"
+                        TSqlCmd.CommandText = "update T_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv("Col_From_Adjusted_EntNo", iRow).Value) & " AND SP_TYPE=@sp_type"
                         TSqlCmd.ExecuteNonQuery()
                         Flag_Unpaid = 0
                     End If
@@ -982,7 +982,7 @@ Public Class BLogic_T_Agcy_CashMn_NewPay
                 ' Only bills the voucher had closed ("C") are reopened to 'P'.
                 If P_Dgv("Col_CloseBill", iRow).Value.ToString = "C" Then
                     If P_Dgv("col_nw_old", iRow).Value = "N" Then
-                        If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1SL" Then
+                        If P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1SL" Or P_Dgv("col_sp_type", iRow).Value.ToString.Trim = "1PU" Then
                             Sp_Table_Name = "T_AGENCY"
                         End If
                         TSqlCmd.CommandText = "Update " & Sp_Table_Name & " set open_close = 'P' where " & ccc_co_query & " and ent_no = " & Val(P_Dgv("col_xx_ent", iRow).Value) & ""
