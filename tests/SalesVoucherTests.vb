@@ -218,7 +218,13 @@ Public Class SalesVoucherTests
             Assert.Equal(15750D, CDec(Db.Scalar("SELECT NET_TOT FROM T_SALES WHERE CO_PATH = 'T12' AND ENT_NO = @p0", ent)))
             Assert.Equal(15000D, CDec(Db.Scalar("SELECT IT_AMOUNT FROM T_SL_ITEM WHERE CO_PATH = 'T12' AND ENT_NO = @p0 AND SR_NO = 1", ent)))
             Assert.StartsWith("0 12001 15750 0; 1 12002 0 15750; 13 71 0 375", Ledger("1SL", ent))
-            bill.T_NET_TOT = 15800
+            ' A tax posting that cannot be built stops the save before anything is written.
+            bill.T_NET_TOT = 15800 : bill.T_AC_NAME = Nothing
+            Assert.Equal(0, logic.SaveData_ROLL(bill, ent))
+            Assert.Equal(15750D, CDec(Db.Scalar("SELECT NET_TOT FROM T_SALES WHERE CO_PATH = 'T12' AND ENT_NO = @p0", ent)))
+            Assert.StartsWith("0 12001 15750 0; 1 12002 0 15750; 13 71 0 375", Ledger("1SL", ent))
+            Assert.Single(boxes.Texts) : boxes.Texts.Clear()
+            bill.T_AC_NAME = ""
             Assert.Equal(1, logic.SaveData_ROLL(bill, ent))
             Assert.Equal(15800D, CDec(Db.Scalar("SELECT NET_TOT FROM T_SALES WHERE CO_PATH = 'T12' AND ENT_NO = @p0", ent)))
             Assert.Equal(1, Db.Scalar("SELECT COUNT(*) FROM T_SL_ITEM WHERE CO_PATH = 'T12' AND ENT_NO = @p0", ent))

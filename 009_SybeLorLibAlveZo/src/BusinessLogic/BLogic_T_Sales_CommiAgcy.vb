@@ -566,7 +566,8 @@ Public Class BLogic_T_Sales_CommiAgcy
                 Dt_zTranData_Table.Rows.Add(Dr_zTranData_Row)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Return 0
         End Try
 
         Dim p_HasError As Boolean = False
