@@ -79,6 +79,8 @@ Public Class ComFunctionTests
             Assert.Equal({"BLUE|2|sky", "GREEN|3|leaf", "RED|1|dark"}, lv.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray())
             rep.DataSet_To_ListView_Without_CoPath(lvBook, "MST_BOOK_MN", "BOOK_CODE,BOOK_NAME", "BOOK_NAME", "BOOK_CODE", "BOOK_CODE DESC", "BOOK_CODE BETWEEN 9010 AND 9019")
             Assert.Equal({"BANK BOOK", "CASH BOOK", "SALES BOOK"}, lvBook.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+            rep.DataSet_To_ListView_Without_CoPath(lvBook, "MST_BOOK_MN", "BOOK_CODE,BOOK_NAME", "BOOK_NAME", "BOOK_CODE", "BOOK_CODE DESC", "BOOK_CODE = 9020")
+            Assert.Empty(lvBook.Items)
         End Using
     End Sub
 

@@ -39,8 +39,7 @@ Public Class BLogic_Com_Reports_Function
         Dim MyData As New DataTable
 
         MyData = Bus_CommLogic.GetData_ByColumn_Without_CoPath(P_Table, P_Column_All, P_Order, P_Query)
-        ' Items are cleared only when rows come back. An empty result leaves the earlier items in
-        ' place.
+        ' Items are cleared whether or not rows come back, so an empty result empties the list.
         If MyData.Rows.Count > 0 Then
             Dim dtrow As DataRow() = MyData.Select(Nothing, P_Order)
             MyData = Nothing
@@ -57,6 +56,7 @@ Public Class BLogic_Com_Reports_Function
                 End If
             Next i
         Else
+            P_ListView.Items.Clear()
             MyData = Nothing
         End If
     End Sub
