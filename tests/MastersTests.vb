@@ -93,6 +93,18 @@ Public Class MastersTests
     End Sub
 
     <Fact>
+    Public Sub StationWithoutAStateCodeReadsWithStateCodeZero()
+        Db.Execute("DELETE FROM MST_STATION WHERE CO_PATH = @p0 AND ST_CODE = 10800", "T10")
+        Db.Execute("INSERT INTO MST_STATION (CO_PATH, ST_CODE, ST_NAME) VALUES (@p0, 10800, 'NO STATE')", "T10")
+        Try
+            Dim got = New BLogic_Mst_Station().GetDataObj("MST_STATION", "ST_CODE = 10800")
+            Assert.Equal({"NO STATE", "0"}, {got.T_ST_NAME, CStr(got.T_STATE_CODE)})
+        Finally
+            Db.Execute("DELETE FROM MST_STATION WHERE CO_PATH = @p0 AND ST_CODE = 10800", "T10")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CompanyInsertsWithTheNextCodeAndAnEditKeepsTheYearLinks()
         Db.Execute("DELETE FROM J_COMPANY WHERE CO_PATH = 'T10NEW'")
         Dim b As New BLogic_J_Company(), m = CInt(Db.Scalar("SELECT MAX(CO_CODE) FROM J_COMPANY"))
@@ -187,7 +199,7 @@ Public Class MastersTests
         Dim c As New Obj_TT_Call_Book With {.T_ENT_DATE = "01/04/2024", .T_NEXT_DATE = "10/04/2024", .T_REMARK = "FIRST", .T_STATUS = "P"}
         Assert.Equal(1, b.SaveDataObj(c, 1))
         Assert.Equal(1, b.SaveDataObj(New Obj_TT_Call_Book With {.T_ENT_DATE = "02/04/2024", .T_NEXT_DATE = "12/04/2024", .T_REMARK = "SECOND"}, 1))
-        c.T_ENT_NO = m + 1 : c.T_REMARK = "FIRST EDITED" : c.T_NEXT_DATE = "20/04/2024"
+        c.T_REMARK = "FIRST EDITED" : c.T_NEXT_DATE = "20/04/2024"
         Assert.Equal(1, b.SaveDataObj(c, 2))
         Dim got = b.GetDataObj("VW_TT_CALL_BOOK", "ENT_NO = " & (m + 1))
         Assert.Equal({"FIRST EDITED", "01/04/2024", "20/04/2024"}, {got.T_REMARK, CDate(got.T_ENT_DATE).ToString("dd/MM/yyyy"), CDate(got.T_NEXT_DATE).ToString("dd/MM/yyyy")})

@@ -24,9 +24,7 @@ Public Class BLogic_Mst_Station
             OBJ.T_STATE = Tmp_Dt_Df.Rows(0)("state").ToString
             OBJ.T_PIN_CODE = Tmp_Dt_Df.Rows(0)("pin_code").ToString
             OBJ.T_DISTANCE = Tmp_Dt_Df.Rows(0)("DISTANCE").ToString
-            ' CInt throws on an empty or non-numeric STATE_CODE, where Val on st_code would give
-            ' 0. The exception is not caught in this method.
-            OBJ.T_STATE_CODE = CInt(Tmp_Dt_Df.Rows(0)("STATE_CODE").ToString)
+            OBJ.T_STATE_CODE = Val(Tmp_Dt_Df.Rows(0)("STATE_CODE").ToString)
         Else
             OBJ = Nothing
         End If

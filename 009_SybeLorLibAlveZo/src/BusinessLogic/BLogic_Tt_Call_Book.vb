@@ -122,6 +122,7 @@ Namespace BusinessLogic
             SaveFinal_ROLL(dt, P_EntNo, P_BtnClick, HasErrorInTransaction)
             If HasErrorInTransaction = False Then
                 retval = 1
+                objAddress.T_ENT_NO = P_EntNo
             Else
                 retval = 0
             End If
