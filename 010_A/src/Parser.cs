@@ -197,14 +197,14 @@ namespace A
             {
                 s = value.Split(' ');
             }
-            // Input order is left, top, right, bottom, but the constructor receives left, right,
-            // top, bottom; "1 2 3 4" becomes Margins(1, 3, 2, 4).
+            // Input order is left, right, top, bottom, while the constructor takes left, top,
+            // right, bottom; "1 2 3 4" becomes Margins(1, 3, 2, 4).
             return new TelsaNex.Drawing.Margins(int.Parse(s[0]), int.Parse(s[2]), int.Parse(s[1]), int.Parse(s[3]));
         }
         public static string Format(TelsaNex.Drawing.Margins value)
         {
-            // The output order is left, right, top, bottom, which differs from the order
-            // ParseMargins reads, so a formatted value does not parse back to the same margins.
+            // The output order is left, right, top, bottom, the order ParseMargins reads, so a
+            // formatted value parses back to the same margins.
             return (Convert.ToString(value.Left) + " " + Convert.ToString(value.Right) + " " + Convert.ToString(value.Top) + " " + Convert.ToString(value.Bottom));
         }
         #endregion
