@@ -121,7 +121,7 @@ Public Class CashAgencyVoucherTests
         ' a sale and an old bill closed by this receipt, and an earlier on-account receipt (312) set against them
         Dim g = Grid(CashCols, "col_cp=C;col_nw_old=N;col_sp_type=1SL;col_xx_ent=311;Col_CloseBill=C;col_adj=500;col_pm1=-;col_amt1=5",
                      "col_cp=C;col_nw_old=O;col_sp_type=1SL;col_xx_ent=313;Col_CloseBill=C;col_adj=300",
-                     "col_nw_old=;col_sp_type=1CB;col_xx_ent=312;Col_From_Adjusted_EntNo=312;Col_From_Adjusted_SpType=1CB;col_adj=-200")
+                     "col_nw_old=;col_sp_type=1CB;Col_From_Adjusted_EntNo=312;Col_From_Adjusted_SpType=1CB;col_adj=-200")
         Dim o As New Obj_T_Cash_Adjusted_Mn With {.T_SRAL_NO = 7, .T_NCSRAL_NO = "R7", .T_REC_PAY = "R", .T_TR_CODE = 1, .T_AC_CODE = 2,
             .T_REC_DATE = "11/05/2024", .T_REC_AMT = 600, .T_ACC_BILL = "B", .T_CHQ_DATE = "11/05/2024", .T_RT_DATE = "11/05/2024"}
         Dim b As New BLogic_T_Cash_NewMn(), n = CInt(Db.Scalar("SELECT ISNULL(MAX(ENT_NO), 0) + 1 FROM T_CASH_MN WHERE CO_PATH = @p0", Co))

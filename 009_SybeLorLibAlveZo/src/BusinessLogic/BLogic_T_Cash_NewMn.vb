@@ -1255,12 +1255,12 @@ Public Class BLogic_T_Cash_NewMn
 
             For k = 0 To P_Dgv.Rows.Count - 2
                 Strr = P_Dgv.Item("col_sp_type", k).Value.ToString.Trim
-                ' Lines with no linked entry number skip the release step, but their pending flag
+                ' Lines with no adjusted entry number skip the release step, but their pending flag
                 ' and close state are still reset below.
-                If Val(P_Dgv.Item("col_xx_ent", k).Value) = 0 Then
+                If Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) = 0 Then
                 Else
                     If P_Dgv.Item("col_sp_type", k).Value.ToString.Trim = "1CB" Then
-                        cmd.CommandText = "update T_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", k).Value) & ""
+                        cmd.CommandText = "update T_CASH_MN  set to_adjusted_Entno=0,LOCK_ENTRY='' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) & ""
                         cmd.ExecuteNonQuery()
                         ' Cash_Adjust marks that the source entry's ledger rows go back to ACC_PAY
                         ' 'A', and it is cleared after each use. 1UNLST lines never set it, and
@@ -1268,18 +1268,18 @@ Public Class BLogic_T_Cash_NewMn
                         Cash_Adjust = 1
                     ElseIf P_Dgv.Item("col_sp_type", k).Value.ToString.Trim = "1JVGST" Then
 
-                        cmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", k).Value) & ""
+                        cmd.CommandText = "update T_JV_GST   set to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) & ""
                         cmd.ExecuteNonQuery()
                         Cash_Adjust = 1
                     ElseIf P_Dgv.Item("col_sp_type", k).Value.ToString.Trim = "1UNLST" Then
 
-                        cmd.CommandText = "update T_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", k).Value) & ""
+                        cmd.CommandText = "update T_UNADJUST set status='P',to_adjusted_Entno=0 where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) & ""
                         cmd.ExecuteNonQuery()
 
                     ElseIf P_Dgv.Item("col_sp_type", k).Value.ToString.Trim = "1PU" Then
 
                         If P_Dgv.Item("col_nw_old", k).Value.ToString.Trim = "" Then
-                            cmd.CommandText = "update T_PURCHASE set OPEN_CLOSE='P' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", k).Value) & ""
+                            cmd.CommandText = "update T_PURCHASE set OPEN_CLOSE='P' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) & ""
                             cmd.ExecuteNonQuery()
                             Cash_Adjust = 1
                         End If
@@ -1290,7 +1290,7 @@ Public Class BLogic_T_Cash_NewMn
                     If Cash_Adjust = 1 Then
                         cmd.Parameters.Clear()
                         cmd.Parameters.AddWithValue("@sp_type", P_Dgv.Item("col_sp_type", k).Value & "")
-                        cmd.CommandText = "update T_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("col_xx_ent", k).Value) & " AND SP_TYPE=@sp_type"
+                        cmd.CommandText = "update T_TRANDATA set ACC_PAY='A' where " & ccc_co_query & " and ent_no=" & Val(P_Dgv.Item("Col_From_Adjusted_EntNo", k).Value) & " AND SP_TYPE=@sp_type"
                         cmd.ExecuteNonQuery()
                         Cash_Adjust = 0
 
