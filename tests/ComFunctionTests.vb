@@ -106,7 +106,9 @@ Public Class ComFunctionTests
     Public Sub BillLookupsTellWhereABillWasAdjusted()
         Dim com = Setup()
         ' 100 - 10 and 50 received, 30 returned, 20 adjusted in a journal; the old return does not count.
+        ' Without a return book, the 30 returned is left out.
         Assert.Equal(190D, com.GetOs_Amt_ForBook(5, "1SL", "T_SL_RETU"))
+        Assert.Equal(160D, com.GetOs_Amt_ForBook(5, "1SL"))
         Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted"))
         Dim passed = ""
         Assert.False(com.SearchID_Cash_Bank(CashLines, "*", 5, "1SL", "N", "Adjusted", passed))
@@ -131,7 +133,8 @@ Public Class ComFunctionTests
         Assert.Equal("Ring Road" & vbCrLf & "Market 4" & vbCrLf & "SURAT" & vbCrLf & "0261-2,98250", com.GetData_Address("VW_AC_MAST", "add_1,add_2,st_name,phone_o,mobile", "ac_code = 20"))
         Assert.Equal(1300D, CDec(com.Get_Closing_Balance(20)))
         Assert.Equal(-400D, CDec(com.Get_Closing_Balance(21)))
-        Assert.Equal(-200D, CDec(com.Get_Closing_Balance(20, "05/11/2024")))
+        ' As of 10 May: the opening 1000 and that day's 500, not the 200 of 11 May.
+        Assert.Equal(1500D, CDec(com.Get_Closing_Balance(20, "05/10/2024")))
     End Sub
 
     <Fact>

@@ -443,9 +443,11 @@ Public Class BLogic_Com_Function
         Dim TP_Query As String
         TP_Query = "SELECT ISNULL(SUM(ADJUST),0) AS TOT_ADJUST,ISNULL(SUM(TOT_DISC),0) AS TOT_TOT_DISC FROM T_CASH_RPD " + vbCrLf
         TP_Query = TP_Query & "WHERE " & ccc_co_query & " AND XX_ENT = " & P_XX_EntNo & " AND sp_type = '" & P_Sp_Type & "'" & vbCrLf
-        TP_Query = TP_Query + "UNION ALL" + vbCrLf
-        TP_Query = TP_Query & "SELECT ISNULL(SUM(NET_TOT),0) AS TOT_ADJUST,0 AS TOT_TOT_DISC FROM " & P_ReturnBook & vbCrLf
-        TP_Query = TP_Query & "WHERE  " & ccc_co_query & " AND XX_ENT = " & P_XX_EntNo & " and old_new='N' "
+        If P_ReturnBook <> "NULL" Then
+            TP_Query = TP_Query + "UNION ALL" + vbCrLf
+            TP_Query = TP_Query & "SELECT ISNULL(SUM(NET_TOT),0) AS TOT_ADJUST,0 AS TOT_TOT_DISC FROM " & P_ReturnBook & vbCrLf
+            TP_Query = TP_Query & "WHERE  " & ccc_co_query & " AND XX_ENT = " & P_XX_EntNo & " and old_new='N' "
+        End If
         TP_Query = TP_Query + "UNION ALL" + vbCrLf
         TP_Query = TP_Query & "SELECT ISNULL(SUM(ADJUST),0) AS TOT_ADJUST,0 AS TOT_TOT_DISC FROM T_JV_GST_BILL" + vbCrLf
         TP_Query = TP_Query & "WHERE  " & ccc_co_query & " AND XX_ENT = " & P_XX_EntNo & " and New='N' AND sp_type = '" & P_Sp_Type & "'"
@@ -635,7 +637,8 @@ Public Class BLogic_Com_Function
             TP_Query = "Select case when A.op_drcr='DR' then A.op_bal else -A.op_bal end as cl_bal from mst_ac_mast A where A.co_path='" & ccc_co_path & "' and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr union all " & _
                 "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr"
         Else
-            TP_Query = "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code & " and B.ent_date='" & P_Date & "' group by A.ac_name,A.op_bal,A.op_drcr "
+            TP_Query = "Select case when A.op_drcr='DR' then A.op_bal else -A.op_bal end as cl_bal from mst_ac_mast A where A.co_path='" & ccc_co_path & "' and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr union all " & _
+                "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code & " and B.ent_date<='" & P_Date & "' group by A.ac_name,A.op_bal,A.op_drcr "
         End If
         Dim DT_Get_Closing_Balance As New DataTable
         DT_Get_Closing_Balance = Obj_DataAccess.GetDataByReader(TP_Query, Nothing)
