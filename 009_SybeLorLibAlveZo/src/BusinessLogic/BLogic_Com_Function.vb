@@ -633,13 +633,12 @@ Public Class BLogic_Com_Function
         TP_Query = ""
         Dim TP_OS_Amt As Decimal
         TP_OS_Amt = 0
-        If P_Date = "NULL" Then
-            TP_Query = "Select case when A.op_drcr='DR' then A.op_bal else -A.op_bal end as cl_bal from mst_ac_mast A where A.co_path='" & ccc_co_path & "' and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr union all " & _
-                "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr"
-        Else
-            TP_Query = "Select case when A.op_drcr='DR' then A.op_bal else -A.op_bal end as cl_bal from mst_ac_mast A where A.co_path='" & ccc_co_path & "' and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr union all " & _
-                "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code & " and B.ent_date<='" & P_Date & "' group by A.ac_name,A.op_bal,A.op_drcr "
+        TP_Query = "Select case when A.op_drcr='DR' then A.op_bal else -A.op_bal end as cl_bal from mst_ac_mast A where A.co_path='" & ccc_co_path & "' and A.ac_code=" & P_Ac_Code & " group by A.ac_name,A.op_bal,A.op_drcr union all " & _
+            "Select sum(B.dr_amount)-sum(B.cr_amount) as cl_bal from mst_ac_mast A,t_trandata B where A.co_path='" & ccc_co_path & "' and B.co_path='" & ccc_co_path & "' and A.co_path=B.co_path and A.ac_code = B.ac_code and A.ac_code=" & P_Ac_Code
+        If P_Date <> "NULL" Then
+            TP_Query = TP_Query & " and B.ent_date<='" & P_Date & "'"
         End If
+        TP_Query = TP_Query & " group by A.ac_name,A.op_bal,A.op_drcr"
         Dim DT_Get_Closing_Balance As New DataTable
         DT_Get_Closing_Balance = Obj_DataAccess.GetDataByReader(TP_Query, Nothing)
         If DT_Get_Closing_Balance.Rows.Count > 0 Then
